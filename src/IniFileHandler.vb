@@ -40,7 +40,7 @@ Public Class IniFileHandler
         Function GetPrivateProfileStringByByteArray Lib "KERNEL32.DLL" _
         Alias "GetPrivateProfileStringA" ( _
             ByVal lpAppName As String, _
-            ByVal lpKeyName As String, _
+            <MarshalAs(UnmanagedType.LPStr)> ByVal lpKeyName As String, _
             ByVal lpDefault As String, _
             ByVal lpReturnedString As Byte(), _
             ByVal nSize As Integer, _

@@ -1,0 +1,69 @@
+Imports System.IO
+Imports System.Net.Sockets
+
+' Debian's pyftpdlib on 127.0.0.1:21 (the port the program always dials) with a root folder, user
+' and password of the tests' own, SETUP.ini beside the test host pointing at it, and the work
+' folders where the program looks for them.
+Public Class FtpServer
+    Implements IDisposable
+
+    Public Const User As String = "tester"
+    Public Const Password As String = "secret"
+    Public Shared ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "filebackup-ftp-root")
+    Public Shared ReadOnly Work As String = Path.Combine(Path.GetTempPath(), "filebackup-local")
+    Public Shared ReadOnly Ini As String = Path.Combine(Application.StartupPath, "SETUP.ini")
+    Private ReadOnly server As Process
+
+    Public Sub New()
+        Directory.CreateDirectory(Root)
+        server = Process.Start(New ProcessStartInfo("/usr/bin/python3", String.Format("-m pyftpdlib -i 127.0.0.1 -p 21 -w -d {0} -u {1} -P {2}", Root, User, Password)) With {.UseShellExecute = False, .RedirectStandardError = True})
+        AddHandler server.ErrorDataReceived, Sub(s, e) Return
+        server.BeginErrorReadLine()
+        Dim until As DateTime = DateTime.Now.AddSeconds(20)
+        Do
+            Try
+                Using client As New TcpClient("127.0.0.1", 21)
+                End Using
+                Exit Do
+            Catch ex As SocketException
+                If DateTime.Now > until OrElse server.HasExited Then Throw New InvalidOperationException("pyftpdlib did not start on 127.0.0.1:21", ex)
+                Threading.Thread.Sleep(200)
+            End Try
+        Loop
+    End Sub
+
+    ' Empties the server's root, the local work folder and the program's log, log_dl and TMP
+    ' folders, and writes SETUP.ini with the server's settings (the password encrypted as SET_UP
+    ' does) and the given [SETUP] SETUP value.
+    Public Shared Sub Reset(Optional ByVal setup As String = "1")
+        For Each folder As String In {Root, Work, Local("log"), Local("log_dl"), Local("TMP")}
+            If Directory.Exists(folder) Then Directory.Delete(folder, True)
+            Directory.CreateDirectory(folder)
+        Next
+        File.WriteAllText(Ini, String.Format("[SETUP]{0}SETUP={1}{0}[BACKUP_PLACE]{0}BACKUP_PLACE=127.0.0.1{0}[USER]{0}USER={2}{0}[PASSWORD]{0}PASSWORD={3}{0}[PATH]{0}PATH=/{0}",
+                                             vbCrLf, setup, User, FILE_BACKUP.SET_UP.EncryptString(Password, "YOUR_ENCRYPTION_KEY")))
+    End Sub
+
+    ' A folder under the program's current directory, where it keeps log, log_dl and TMP.
+    Public Shared Function Local(ByVal name As String) As String
+        Return Path.Combine(Directory.GetCurrentDirectory(), name)
+    End Function
+
+    ' Makes a file (and its folders) under the server's root or any other folder.
+    Public Shared Function Put(ByVal folder As String, ByVal name As String, Optional ByVal text As String = "data") As String
+        Dim full As String = Path.Combine(folder, name)
+        Directory.CreateDirectory(Path.GetDirectoryName(full))
+        File.WriteAllText(full, text)
+        Return full
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not server.HasExited Then server.Kill()
+        server.WaitForExit()
+    End Sub
+End Class
+
+<CollectionDefinition("ftp", DisableParallelization:=True)>
+Public Class FtpCollection
+    Implements ICollectionFixture(Of FtpServer)
+End Class

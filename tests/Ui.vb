@@ -1,0 +1,93 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+
+' Drives the program's forms on an STA thread of their own and answers its modal dialogs there:
+' each message box with Reply(its text), recorded in Messages; any other dialog with the first
+' queued handler for its type.
+Public Class Ui
+    Public Shared Messages As New List(Of String)
+    Public Shared Reply As Func(Of String, DialogResult)
+    Private Shared ReadOnly handlers As New List(Of KeyValuePair(Of Type, Action(Of Form)))
+    Private Shared ReadOnly answered As New HashSet(Of Form)
+
+    ' Answers the next dialog of type T with handle.
+    Public Shared Sub OnDialog(Of T As Form)(ByVal handle As Action(Of T))
+        handlers.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) handle(DirectCast(f, T))))
+    End Sub
+
+    ' Runs body with a fresh main window, the program's own default Form1, on a new STA thread.
+    Public Shared Sub Run(ByVal body As Action(Of FILE_BACKUP.Form1))
+        Messages.Clear()
+        handlers.Clear()
+        answered.Clear()
+        Reply = Function(text) DialogResult.Yes
+        Dim failure As Exception = Nothing
+        Dim thread As New Thread(
+            Sub()
+                Dim timer As New System.Windows.Forms.Timer With {.Interval = 50}
+                AddHandler timer.Tick, AddressOf Poll
+                timer.Start()
+                Try
+                    body(FILE_BACKUP.My.MyProject.Forms.Form1)
+                Catch ex As Exception
+                    failure = ex
+                Finally
+                    timer.Stop()
+                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                        f.Close()
+                    Next
+                End Try
+            End Sub)
+        thread.SetApartmentState(ApartmentState.STA)
+        thread.Start()
+        If Not thread.Join(180000) Then Throw New TimeoutException("the forms did not finish")
+        If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
+    End Sub
+
+    ' Starts the main window as the program does: Form1_Load runs on its first Show.
+    Public Shared Function Start() As FILE_BACKUP.Form1
+        Dim main As FILE_BACKUP.Form1 = FILE_BACKUP.My.MyProject.Forms.Form1
+        main.Show()
+        Return main
+    End Function
+
+    Private Shared Sub Poll(ByVal sender As Object, ByVal e As EventArgs)
+        Dim open As List(Of Form) = Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso Not answered.Contains(f)).ToList()
+        For Each f As Form In open
+            If f.GetType().Name = "MessageBoxForm" Then
+                answered.Add(f)
+                Dim text As String = CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
+                Messages.Add(text)
+                f.DialogResult = Reply(text)
+                Return
+            End If
+            Dim index As Integer = handlers.FindIndex(Function(h) h.Key.IsInstanceOfType(f))
+            If index >= 0 Then
+                Dim handle As Action(Of Form) = handlers(index).Value
+                handlers.RemoveAt(index)
+                answered.Add(f)
+                f.BeginInvoke(New MethodInvoker(Sub()
+                                                    handle(f)
+                                                    answered.Remove(f)
+                                                End Sub))
+                Return
+            End If
+        Next
+    End Sub
+
+    ' Waits, pumping messages, until done() holds.
+    Public Shared Sub WaitFor(ByVal done As Func(Of Boolean))
+        Dim until As DateTime = DateTime.Now.AddSeconds(60)
+        While Not done()
+            If DateTime.Now > until Then Throw New TimeoutException("condition not met")
+            Application.DoEvents()
+            Thread.Sleep(20)
+        End While
+    End Sub
+
+    ' Raises a control's protected event method, such as OnDoubleClick, as a user's action would.
+    Public Shared Sub Raise(ByVal target As Control, ByVal method As String, ByVal args As EventArgs)
+        target.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {args.GetType()}, Nothing).Invoke(target, {args})
+    End Sub
+End Class
