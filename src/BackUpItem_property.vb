@@ -19,19 +19,6 @@ Public Class BackUpItem_property
         If Connect() Then
             Dim inifile As New IniFileHandler("SETUP.ini")
 
-            Dim values As String() = inifile.GetSectionName("BACKUP_PATH_LIST")
-            Dim tmp As Integer = 0
-            If values IsNot Nothing Then
-                For Each str As String In values
-                    str = str.Replace("BACKUP_PATH", "")
-                    If tmp < str Then
-                        tmp = str
-                    End If
-                Next
-            End If
-            'Add New Item
-            inifile.SetProfileString("BACKUP_PATH_LIST", "BACKUP_PATH" + (tmp + 1).ToString, Label4.Text)
-
             'Write
             inifile.SetProfileString("BACKUP_PATH_LIST_SAVE", Label4.Text, TextBox2.Text)
             inifile.SetProfileString("BACKUP_PATH_LIST_TITLE", Label4.Text, TextBox3.Text.Replace(vbNewLine, "\n"))

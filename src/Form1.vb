@@ -18,7 +18,7 @@ Public Class Form1
         target = ini_handler("BACKUP_PLACE", "BACKUP_PLACE", "*")
         user = ini_handler("USER", "USER", "*")
         Try
-            password = Form1.DecryptString(ini_handler("PASSWORD", "PASSWORD", "*"), "ENCRYPTION_KEY")
+            password = Form1.DecryptString(ini_handler("PASSWORD", "PASSWORD", "*"), "YOUR_ENCRYPTION_KEY")
         Catch ex As Exception
             password = ""
         End Try

@@ -1001,7 +1001,7 @@ Public Class ProgressBar
     Private Function IsInsideDownloadFolder(ByVal localPath As String) As Boolean
         Try
             Dim basePath As String = Path.GetFullPath(DLP & "\")
-            If Not basePath.EndsWith("\") Then basePath &= "\"
+            If Not basePath.EndsWith(Path.DirectorySeparatorChar) Then basePath &= Path.DirectorySeparatorChar
             Dim fullPath As String = Path.GetFullPath(localPath)
             ' Both paths are normalised first, so .. segments in a remote name are resolved before
             ' the check, and the target must lie strictly below DLP. The trailing separator on
