@@ -34,14 +34,14 @@ Public Class FtpServer
 
     ' Empties the server's root, the local work folder and the program's log, log_dl and TMP
     ' folders, and writes SETUP.ini with the server's settings (the password encrypted as SET_UP
-    ' does) and the given [SETUP] SETUP value.
-    Public Shared Sub Reset(Optional ByVal setup As String = "1")
+    ' does), the start folder and the given [SETUP] SETUP value.
+    Public Shared Sub Reset(Optional ByVal start As String = "/", Optional ByVal setup As String = "1")
         For Each folder As String In {Root, Work, Local("log"), Local("log_dl"), Local("TMP")}
             If Directory.Exists(folder) Then Directory.Delete(folder, True)
             Directory.CreateDirectory(folder)
         Next
-        File.WriteAllText(Ini, String.Format("[SETUP]{0}SETUP={1}{0}[BACKUP_PLACE]{0}BACKUP_PLACE=127.0.0.1{0}[USER]{0}USER={2}{0}[PASSWORD]{0}PASSWORD={3}{0}[PATH]{0}PATH=/{0}",
-                                             vbCrLf, setup, User, FILE_BACKUP.SET_UP.EncryptString(Password, "YOUR_ENCRYPTION_KEY")))
+        File.WriteAllText(Ini, String.Format("[SETUP]{0}SETUP={1}{0}[BACKUP_PLACE]{0}BACKUP_PLACE=127.0.0.1{0}[USER]{0}USER={2}{0}[PASSWORD]{0}PASSWORD={3}{0}[PATH]{0}PATH={4}{0}",
+                                             vbCrLf, setup, User, FILE_BACKUP.SET_UP.EncryptString(Password, "YOUR_ENCRYPTION_KEY"), start))
     End Sub
 
     ' A folder under the program's current directory, where it keeps log, log_dl and TMP.

@@ -16,32 +16,64 @@ Public Class Ui
         handlers.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) handle(DirectCast(f, T))))
     End Sub
 
-    ' Runs body with a fresh main window, the program's own default Form1, on a new STA thread.
+    ' Answers the next folder browser with folder, as a user choosing it would.
+    Public Shared Sub ChooseFolder(ByVal folder As String)
+        Dim formType As Type = GetType(CommonDialog).GetNestedType("DialogForm", BindingFlags.NonPublic)
+        handlers.Add(New KeyValuePair(Of Type, Action(Of Form))(formType,
+            Sub(f)
+                Dim dialog As FolderBrowserDialog = formType.GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
+                dialog.SelectedPath = folder
+                f.DialogResult = DialogResult.OK
+            End Sub))
+    End Sub
+
+    ' Mono's Windows Forms keeps to the thread that first used it, so every test's forms run on
+    ' this one STA thread, one body at a time.
+    Private Shared ReadOnly work As New Concurrent.BlockingCollection(Of Action)
+    Private Shared ReadOnly uiThread As Thread = StartUiThread()
+
+    Private Shared Function StartUiThread() As Thread
+        Dim t As New Thread(Sub()
+                                For Each body As Action In work.GetConsumingEnumerable()
+                                    body()
+                                Next
+                            End Sub)
+        t.IsBackground = True
+        t.SetApartmentState(ApartmentState.STA)
+        t.Start()
+        Return t
+    End Function
+
+    ' Runs body with a fresh main window, the program's own default Form1, on the forms' thread.
     Public Shared Sub Run(ByVal body As Action(Of FILE_BACKUP.Form1))
         Messages.Clear()
         handlers.Clear()
         answered.Clear()
         Reply = Function(text) DialogResult.Yes
         Dim failure As Exception = Nothing
-        Dim thread As New Thread(
-            Sub()
-                Dim timer As New System.Windows.Forms.Timer With {.Interval = 50}
-                AddHandler timer.Tick, AddressOf Poll
-                timer.Start()
-                Try
-                    body(FILE_BACKUP.My.MyProject.Forms.Form1)
-                Catch ex As Exception
-                    failure = ex
-                Finally
-                    timer.Stop()
-                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                        f.Close()
-                    Next
-                End Try
-            End Sub)
-        thread.SetApartmentState(ApartmentState.STA)
-        thread.Start()
-        If Not thread.Join(180000) Then Throw New TimeoutException("the forms did not finish")
+        Dim finished As New ManualResetEventSlim()
+        Dim onError As ThreadExceptionEventHandler = Sub(s, e) failure = If(failure, e.Exception)
+        work.Add(Sub()
+                     Dim timer As New System.Windows.Forms.Timer With {.Interval = 50}
+                     AddHandler timer.Tick, AddressOf Poll
+                     ' An exception in a form's event handler reaches here instead of the caller.
+                     AddHandler Application.ThreadException, onError
+                     timer.Start()
+                     Try
+                         body(FILE_BACKUP.My.MyProject.Forms.Form1)
+                     Catch ex As Exception
+                         failure = If(failure, ex)
+                     Finally
+                         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                             f.Close()
+                         Next
+                         timer.Stop()
+                         timer.Dispose()
+                         RemoveHandler Application.ThreadException, onError
+                         finished.Set()
+                     End Try
+                 End Sub)
+        If Not finished.Wait(60000) Then Throw New TimeoutException("the forms did not finish; messages: " & String.Join(" / ", Messages))
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
 
