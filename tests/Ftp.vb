@@ -16,9 +16,8 @@ Public Class FtpServer
 
     Public Sub New()
         Directory.CreateDirectory(Root)
-        server = Process.Start(New ProcessStartInfo("/usr/bin/python3", String.Format("-m pyftpdlib -i 127.0.0.1 -p 21 -w -d {0} -u {1} -P {2}", Root, User, Password)) With {.UseShellExecute = False, .RedirectStandardError = True})
-        AddHandler server.ErrorDataReceived, Sub(s, e) Return
-        server.BeginErrorReadLine()
+        ' The server's log goes to /dev/null: a pipe left unread would fill and stall the server.
+        server = Process.Start(New ProcessStartInfo("/bin/sh", String.Format("-c ""exec /usr/bin/python3 -m pyftpdlib -i 127.0.0.1 -p 21 -w -d {0} -u {1} -P {2} 2>/dev/null""", Root, User, Password)) With {.UseShellExecute = False})
         Dim until As DateTime = DateTime.Now.AddSeconds(20)
         Do
             Try
@@ -42,6 +41,12 @@ Public Class FtpServer
         Next
         File.WriteAllText(Ini, String.Format("[SETUP]{0}SETUP={1}{0}[BACKUP_PLACE]{0}BACKUP_PLACE=127.0.0.1{0}[USER]{0}USER={2}{0}[PASSWORD]{0}PASSWORD={3}{0}[PATH]{0}PATH={4}{0}",
                                              vbCrLf, setup, User, FILE_BACKUP.SET_UP.EncryptString(Password, "YOUR_ENCRYPTION_KEY"), start))
+    End Sub
+
+    ' Writes a key of SETUP.ini through the program's own IniFileHandler.
+    Public Shared Sub Seed(ByVal section As String, ByVal key As String, ByVal value As String)
+        Dim ini As New FILE_BACKUP.IniFileHandler("SETUP.ini")
+        ini.SetProfileString(section, key, value)
     End Sub
 
     ' A folder under the program's current directory, where it keeps log, log_dl and TMP.

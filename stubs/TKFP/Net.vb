@@ -43,6 +43,9 @@ Namespace TKFP.Net
 
     Public Class FtpClient
         Friend ReadOnly Client As FluentFTP.FtpClient
+        ' The forms leave some clients open. Under Mono, finalizing an open client that used active
+        ' mode closes a socket of another client, so each stays referenced until Close.
+        Private Shared ReadOnly connected As New HashSet(Of FtpClient)
 
         Public ListType As ListType
         ' This stand-in keeps no cache, so the cache intervals are kept only as given.
@@ -109,6 +112,9 @@ Namespace TKFP.Net
         Public Function Connect() As Boolean
             Try
                 Client.Connect()
+                SyncLock connected
+                    connected.Add(Me)
+                End SyncLock
                 Return True
             Catch ex As FtpAuthenticationException
                 Return False
@@ -117,6 +123,9 @@ Namespace TKFP.Net
 
         Public Sub Close()
             Client.Disconnect()
+            SyncLock connected
+                connected.Remove(Me)
+            End SyncLock
         End Sub
     End Class
 

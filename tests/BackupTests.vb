@@ -1,0 +1,199 @@
+Imports System.IO
+
+<Collection("ftp")>
+Public Class BackupTests
+
+    Private Shared Function IniText() As String
+        Return File.ReadAllText(FtpServer.Ini)
+    End Function
+
+    ' A backup-list entry as backup_set writes it.
+    Private Shared Sub AddEntry(ByVal number As Integer, ByVal local As String, ByVal save As String, ByVal title As String)
+        FtpServer.Seed("BACKUP_PATH_LIST", "BACKUP_PATH" & number, local)
+        FtpServer.Seed("BACKUP_PATH_LIST_SAVE", local, save)
+        FtpServer.Seed("BACKUP_PATH_LIST_TITLE", local, title)
+        FtpServer.Seed("BACKUP_PATH_LIST_NOTE", local, "note " & title)
+    End Sub
+
+    ' A restore-list entry as a backup writes it.
+    Private Shared Sub AddRestore(ByVal number As Integer, ByVal name As String, ByVal local As String, ByVal save As String)
+        FtpServer.Seed("RESTORATION_NAME", "RESTORATION_NAME" & number, name)
+        FtpServer.Seed("RESTORATION_PATH_LIST", name, local)
+        FtpServer.Seed("RESTORATION_PATH_LIST_SAVE", name, save)
+    End Sub
+
+    Private Shared Sub Check(ByVal list As ListView, ByVal text As String)
+        list.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = text).Checked = True
+    End Sub
+
+    Private Shared Function Texts(ByVal list As ListView) As String()
+        Return list.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray()
+    End Function
+
+    ' Job 11: PathIn then backup_set add a local folder with its destination, title and note; the
+    ' same path twice is refused.
+    <Fact>
+    Public Sub AddToTheBackupList()
+        FtpServer.Reset()
+        Dim local As String = Path.Combine(FtpServer.Work, "photos")
+        Directory.CreateDirectory(local)
+        Ui.Run(Sub(main)
+                   Ui.Start()
+                   For Each attempt As Integer In {1, 2}
+                       Ui.OnDialog(Of FILE_BACKUP.PathIn)(Sub(d)
+                                                             d.TextBox1.Text = local
+                                                             d.OK_Button.PerformClick()
+                                                         End Sub)
+                   Next
+                   Ui.OnDialog(Of FILE_BACKUP.backup_set)(Sub(d)
+                                                             Assert.Equal(local, d.backup_path.Text)
+                                                             Assert.Equal("/", d.TextBox2.Text)
+                                                             d.TextBox3.Text = "写真"
+                                                             d.TextBox1.Text = "メモ"
+                                                             d.OK_Button.PerformClick()
+                                                         End Sub)
+                   main.ToolStripButton2.PerformClick()
+                   Dim row As ListViewItem = main.ListView1.Items(0)
+                   Assert.Equal({local, "/", "写真"}, {row.Text, row.SubItems(1).Text, row.SubItems(2).Text})
+                   main.バックアップリストに追加ToolStripMenuItem.PerformClick()
+                   Assert.Equal("同じパスが存在します", Ui.Messages.Last())
+                   Assert.Single(main.ListView1.Items)
+               End Sub)
+        Dim text As String = IniText()
+        For Each line As String In {"BACKUP_PATH1=" & local, local & "=/", local & "=写真", local & "=メモ"}
+            Assert.Contains(line & vbCrLf, text)
+        Next
+    End Sub
+
+    ' Job 12: the checked entries leave SETUP.ini and the list.
+    <Fact>
+    Public Sub RemoveFromTheBackupList()
+        FtpServer.Reset()
+        AddEntry(1, "/keep", "/", "keep")
+        AddEntry(2, "/drop", "/", "drop")
+        Ui.Run(Sub(main)
+                   Ui.Start()
+                   Check(main.ListView1, "/drop")
+                   main.ToolStripButton3.PerformClick()
+                   Assert.Equal({"/keep"}, Texts(main.ListView1))
+               End Sub)
+        Assert.DoesNotContain("=/drop", IniText())
+        Assert.DoesNotContain("/drop=", IniText().Replace("/drop=drop", ""))
+    End Sub
+
+    ' Job 13: the property dialog shows an entry's destination, title and note and rewrites them,
+    ' leaving one row for the path.
+    <Fact>
+    Public Sub EditBackupEntryProperties()
+        FtpServer.Reset()
+        Directory.CreateDirectory(Path.Combine(FtpServer.Root, "elsewhere"))
+        AddEntry(1, "/src", "/", "old title")
+        Ui.Run(Sub(main)
+                   Ui.Start()
+                   main.ListView1.Items(0).Selected = True
+                   Dim shown As FILE_BACKUP.BackUpItem_property = Nothing
+                   Ui.OnDialog(Of FILE_BACKUP.BackUpItem_property)(Sub(d)
+                                                                      shown = d
+                                                                      Assert.Equal({"/", "old title", "note old title"}, {d.TextBox2.Text, d.TextBox3.Text, d.TextBox1.Text})
+                                                                      d.TextBox2.Text = "/elsewhere"
+                                                                      d.TextBox3.Text = "new title"
+                                                                      d.OK_Button.PerformClick()
+                                                                  End Sub)
+                   main.プロパティToolStripMenuItem.PerformClick()
+                   Ui.WaitFor(Function() shown IsNot Nothing AndAlso shown.IsDisposed)
+               End Sub)
+        Dim text As String = IniText()
+        Assert.Contains("/src=/elsewhere" & vbCrLf, text)
+        Assert.Contains("/src=new title" & vbCrLf, text)
+        Assert.Single(text.Split({vbCrLf}, StringSplitOptions.None).Where(Function(l) l.EndsWith("=/src")))
+    End Sub
+
+    ' Job 14: each checked folder goes up with its subfolders and files into destination/NAME_date,
+    ' a restore-list entry is added, the log is gone at the end, and a missing folder is reported.
+    <Fact>
+    Public Sub RunABackup()
+        FtpServer.Reset()
+        Dim local As String = Path.Combine(FtpServer.Work, "work")
+        FtpServer.Put(local, "top.txt", "top")
+        FtpServer.Put(Path.Combine(local, "a", "b"), "deep.txt", "deep")
+        Directory.CreateDirectory(Path.Combine(FtpServer.Root, "backups"))
+        AddEntry(1, local, "/backups/", "work")
+        AddEntry(2, Path.Combine(FtpServer.Work, "missing"), "/backups/", "missing")
+        Ui.Run(Sub(main)
+                   Ui.Start()
+                   Check(main.ListView1, local)
+                   Check(main.ListView1, Path.Combine(FtpServer.Work, "missing"))
+                   main.ToolStripButton4.PerformClick()
+                   Assert.Equal("バックアップ完了", main.statusBar1.Text)
+                   Assert.Single(Ui.Messages.Where(Function(m) m.StartsWith(Path.Combine(FtpServer.Work, "missing") & vbCrLf) AndAlso m.EndsWith("はローカルにフォルダが存在しないかパスが間違えています")))
+                   Assert.Matches("^work_\d{14}$", main.ListView2.Items(0).Text)
+               End Sub)
+        Dim uploaded As String = Directory.GetDirectories(Path.Combine(FtpServer.Root, "backups")).Single()
+        Assert.Equal("top", File.ReadAllText(Path.Combine(uploaded, "top.txt")))
+        Assert.Equal("deep", File.ReadAllText(Path.Combine(uploaded, "a", "b", "deep.txt")))
+        Dim name As String = Path.GetFileName(uploaded)
+        For Each line As String In {"RESTORATION_NAME1=" & name, name & "=" & local, name & "=/backups/"}
+            Assert.Contains(line & vbCrLf, IniText())
+        Next
+        Assert.Empty(Directory.GetFiles(FtpServer.Local("log")))
+    End Sub
+
+    ' Job 16: the checked backups are downloaded into the chosen local folder.
+    <Fact>
+    Public Sub RestoreABackup()
+        FtpServer.Reset()
+        Dim backup As String = Path.Combine(FtpServer.Root, "work_20260101000000")
+        FtpServer.Put(backup, "top.txt", "top")
+        FtpServer.Put(Path.Combine(backup, "a"), "in.txt", "in")
+        AddRestore(1, "work_20260101000000", "/local/work", "/")
+        Ui.Run(Sub(main)
+                   Ui.Start()
+                   main.TabControl2.SelectedIndex = 1
+                   Check(main.ListView2, "work_20260101000000")
+                   Ui.ChooseFolder(FtpServer.Work)
+                   main.ToolStripButton1.PerformClick()
+                   Assert.Equal("ダウンロード完了", main.statusBar1.Text)
+               End Sub)
+        Assert.Equal("top", File.ReadAllText(Path.Combine(FtpServer.Work, "work_20260101000000", "top.txt")))
+        Assert.Equal("in", File.ReadAllText(Path.Combine(FtpServer.Work, "work_20260101000000", "a", "in.txt")))
+    End Sub
+
+    ' Job 17: the checked entries leave SETUP.ini and the restore list.
+    <Fact>
+    Public Sub RemoveFromTheRestoreList()
+        FtpServer.Reset()
+        AddRestore(1, "keep_20260101000000", "/keep", "/")
+        AddRestore(2, "drop_20260101000000", "/drop", "/")
+        Ui.Run(Sub(main)
+                   Ui.Start()
+                   main.TabControl2.SelectedIndex = 1
+                   Check(main.ListView2, "drop_20260101000000")
+                   main.ToolStripButton6.PerformClick()
+                   Assert.Equal({"keep_20260101000000"}, Texts(main.ListView2))
+               End Sub)
+        Assert.DoesNotContain("drop_20260101000000", IniText())
+    End Sub
+
+    ' Job 18: the toolbar buttons follow the tab and the checked items.
+    <Fact>
+    Public Sub ButtonsFollowTabsAndChecks()
+        FtpServer.Reset()
+        AddEntry(1, "/src", "/", "src")
+        AddRestore(1, "src_20260101000000", "/src", "/")
+        Ui.Run(Sub(main)
+                   Dim states As Func(Of String) = Function() String.Concat({main.ToolStripButton1, main.ToolStripButton2, main.ToolStripButton3, main.ToolStripButton4, main.ToolStripButton6}.Select(Function(b) If(b.Enabled, "1", "0")))
+                   Ui.Start()
+                   Assert.Equal("01000", states())
+                   main.ListView1.Items(0).Checked = True
+                   Assert.Equal("01110", states())
+                   main.TabControl2.SelectedIndex = 1
+                   Assert.Equal("00000", states())
+                   main.ListView2.Items(0).Checked = True
+                   Assert.Equal("10001", states())
+                   main.ListView2.Items(0).Checked = False
+                   Assert.Equal("00000", states())
+                   main.TabControl2.SelectedIndex = 0
+                   Assert.Equal("01110", states())
+               End Sub)
+    End Sub
+End Class
