@@ -196,4 +196,46 @@ Public Class BackupTests
                    Assert.Equal("01110", states())
                End Sub)
     End Sub
+
+    ' Job 15: キャンセル stops the backup before its next item and rewrites the log; the resume that
+    ' start offers uploads only what is left.
+    <Fact>
+    Public Sub CancelledBackupResumesWithWhatIsLeft()
+        FtpServer.Reset()
+        Dim local As String = Path.Combine(FtpServer.Work, "many")
+        For n As Integer = 1 To 60
+            FtpServer.Put(local, String.Format("f{0:000}.txt", n), n.ToString())
+        Next
+        AddEntry(1, local, "/", "many")
+        Dim log As String = Nothing
+        Ui.Run(Sub(main)
+                   Ui.Start()
+                   Check(main.ListView1, local)
+                   Ui.OnDialog(Of FILE_BACKUP.ProgressBar)(Sub(d)
+                                                              Ui.WaitFor(Function() d.Button1.Enabled AndAlso Directory.GetDirectories(FtpServer.Root, "many_*").Any(Function(f) Directory.GetFiles(f).Length >= 5))
+                                                              d.Button1.PerformClick()
+                                                          End Sub)
+                   main.ToolStripButton4.PerformClick()
+                   Assert.Contains("アップロードが中断されました", Ui.Messages)
+                   log = File.ReadAllText(Directory.GetFiles(FtpServer.Local("log")).Single())
+               End Sub)
+        Dim uploaded As String = Directory.GetDirectories(FtpServer.Root, "many_*").Single()
+        Dim done As String() = Directory.GetFiles(uploaded)
+        Assert.InRange(done.Length, 1, 59)
+        Assert.Contains("1," & Path.Combine(local, Path.GetFileName(done(0))) & vbCrLf, log)
+        Assert.Contains("0," & Path.Combine(local, "f060.txt") & vbCrLf, log)
+        ' A file the cancelled run uploaded is removed on the server: the resume must not send it again.
+        File.Delete(done(0))
+        Ui.Run(Sub(main)
+                   Ui.Start()
+                   Check(main.ListView1, local)
+                   main.ToolStripButton4.PerformClick()
+                   Assert.Contains("前回の続きからバックアップを開始しますか？", Ui.Messages)
+                   Assert.Equal("バックアップ完了", main.statusBar1.Text)
+               End Sub)
+        Assert.Equal(59, Directory.GetFiles(uploaded).Length)
+        Assert.False(File.Exists(done(0)))
+        Assert.Equal("60", File.ReadAllText(Path.Combine(uploaded, "f060.txt")))
+        Assert.Empty(Directory.GetFiles(FtpServer.Local("log")))
+    End Sub
 End Class

@@ -172,4 +172,33 @@ Public Class BrowseTests
         Assert.Equal("3", File.ReadAllText(Path.Combine(FtpServer.Work, "dir", "three.txt")))
         Assert.Empty(Directory.GetFiles(FtpServer.Local("log_dl")))
     End Sub
+
+    ' Job 10, resume: a cancelled download leaves its log in log_dl; the next download offers to
+    ' resume it and fetches what is left.
+    <Fact>
+    Public Sub CancelledDownloadResumes()
+        FtpServer.Reset()
+        For n As Integer = 1 To 40
+            FtpServer.Put(Path.Combine(FtpServer.Root, "big"), String.Format("f{0:00}.txt", n), n.ToString())
+        Next
+        Dim target As String = Path.Combine(FtpServer.Work, "big")
+        Ui.Run(Sub(main)
+                   Ui.Start()
+                   SelectOnly(main, "big")
+                   Ui.ChooseFolder(FtpServer.Work)
+                   Ui.OnDialog(Of FILE_BACKUP.ProgressBar)(Sub(d)
+                                                              Ui.WaitFor(Function() d.Button1.Enabled AndAlso Directory.Exists(target) AndAlso Directory.GetFiles(target).Length >= 3)
+                                                              d.Button1.PerformClick()
+                                                          End Sub)
+                   main.ダウンロードToolStripMenuItem.PerformClick()
+                   Assert.Contains("ダウンロードを終了しました", Ui.Messages)
+                   Assert.InRange(Directory.GetFiles(target).Length, 1, 39)
+                   Assert.Single(Directory.GetFiles(FtpServer.Local("log_dl")))
+                   main.ダウンロードToolStripMenuItem.PerformClick()
+                   Assert.Contains("前回の続きからバックアップを開始しますか？", Ui.Messages)
+               End Sub)
+        Assert.Equal(40, Directory.GetFiles(target).Length)
+        Assert.Equal("40", File.ReadAllText(Path.Combine(target, "f40.txt")))
+        Assert.Empty(Directory.GetFiles(FtpServer.Local("log_dl")))
+    End Sub
 End Class
