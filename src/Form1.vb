@@ -150,7 +150,7 @@ Public Class Form1
                 listItem.SubItems.Add(str)
                 str = ini_handler("RESTORATION_PATH_LIST_SAVE", listItem.Text, "*")
                 listItem.SubItems.Add(str)
-                str = ini_handler("RESTORATIONPOINT", listItem.Text, "指定なし")
+                str = ini_handler("RESTORATION_PATH_LIST_POINT", listItem.Text, "指定なし")
                 listItem.SubItems.Add(str)
                 ListView2.Items.Add(listItem)
             Next

@@ -65,6 +65,7 @@ Public Class FtpServer
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not server.HasExited Then server.Kill()
         server.WaitForExit()
+        File.Delete(Ini)
     End Sub
 End Class
 
