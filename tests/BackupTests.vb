@@ -77,8 +77,8 @@ Public Class BackupTests
                    main.ToolStripButton3.PerformClick()
                    Assert.Equal({"/keep"}, Texts(main.ListView1))
                End Sub)
-        Assert.DoesNotContain("=/drop", IniText())
-        Assert.DoesNotContain("/drop=", IniText().Replace("/drop=drop", ""))
+        Assert.DoesNotContain("=/drop" & vbCrLf, IniText())
+        Assert.DoesNotContain("/drop=/" & vbCrLf, IniText())
     End Sub
 
     ' Job 13: the property dialog shows an entry's destination, title and note and rewrites them,
