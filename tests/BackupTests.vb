@@ -3,10 +3,6 @@ Imports System.IO
 <Collection("ftp")>
 Public Class BackupTests
 
-    Private Shared Function IniText() As String
-        Return File.ReadAllText(FtpServer.Ini)
-    End Function
-
     ' A backup-list entry as backup_set writes it.
     Private Shared Sub AddEntry(ByVal number As Integer, ByVal local As String, ByVal save As String, ByVal title As String)
         FtpServer.Seed("BACKUP_PATH_LIST", "BACKUP_PATH" & number, local)
@@ -59,7 +55,7 @@ Public Class BackupTests
                    Assert.Equal("同じパスが存在します", Ui.Messages.Last())
                    Assert.Single(main.ListView1.Items)
                End Sub)
-        Dim text As String = IniText()
+        Dim text As String = FtpServer.IniText()
         For Each line As String In {"BACKUP_PATH1=" & local, local & "=/", local & "=写真", local & "=メモ"}
             Assert.Contains(line & vbCrLf, text)
         Next
@@ -77,8 +73,8 @@ Public Class BackupTests
                    main.ToolStripButton3.PerformClick()
                    Assert.Equal({"/keep"}, Texts(main.ListView1))
                End Sub)
-        Assert.DoesNotContain("=/drop" & vbCrLf, IniText())
-        Assert.DoesNotContain("/drop=/" & vbCrLf, IniText())
+        Assert.DoesNotContain("=/drop" & vbCrLf, FtpServer.IniText())
+        Assert.DoesNotContain("/drop=/" & vbCrLf, FtpServer.IniText())
     End Sub
 
     ' Job 13: the property dialog shows an entry's destination, title and note and rewrites them,
@@ -102,7 +98,7 @@ Public Class BackupTests
                    main.プロパティToolStripMenuItem.PerformClick()
                    Ui.WaitFor(Function() shown IsNot Nothing AndAlso shown.IsDisposed)
                End Sub)
-        Dim text As String = IniText()
+        Dim text As String = FtpServer.IniText()
         Assert.Contains("/src=/elsewhere" & vbCrLf, text)
         Assert.Contains("/src=new title" & vbCrLf, text)
         Assert.Single(text.Split({vbCrLf}, StringSplitOptions.None).Where(Function(l) l.EndsWith("=/src")))
@@ -133,7 +129,7 @@ Public Class BackupTests
         Assert.Equal("deep", File.ReadAllText(Path.Combine(uploaded, "a", "b", "deep.txt")))
         Dim name As String = Path.GetFileName(uploaded)
         For Each line As String In {"RESTORATION_NAME1=" & name, name & "=" & local, name & "=/backups/"}
-            Assert.Contains(line & vbCrLf, IniText())
+            Assert.Contains(line & vbCrLf, FtpServer.IniText())
         Next
         Assert.Empty(Directory.GetFiles(FtpServer.Local("log")))
     End Sub
@@ -171,7 +167,7 @@ Public Class BackupTests
                    main.ToolStripButton6.PerformClick()
                    Assert.Equal({"keep_20260101000000"}, Texts(main.ListView2))
                End Sub)
-        Assert.DoesNotContain("drop_20260101000000", IniText())
+        Assert.DoesNotContain("drop_20260101000000", FtpServer.IniText())
     End Sub
 
     ' Job 18: the toolbar buttons follow the tab and the checked items.

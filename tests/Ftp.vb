@@ -43,6 +43,10 @@ Public Class FtpServer
                                              vbCrLf, setup, User, FILE_BACKUP.SET_UP.EncryptString(Password, "YOUR_ENCRYPTION_KEY"), start))
     End Sub
 
+    Public Shared Function IniText() As String
+        Return File.ReadAllText(Ini)
+    End Function
+
     ' Writes a key of SETUP.ini through the program's own IniFileHandler.
     Public Shared Sub Seed(ByVal section As String, ByVal key As String, ByVal value As String)
         Dim ini As New FILE_BACKUP.IniFileHandler("SETUP.ini")

@@ -44,7 +44,7 @@ Public Class RuleTests
                    Assert.Contains("保存先が存在しません", Ui.Messages)
                    Assert.Empty(main.ListView1.Items)
                End Sub)
-        Assert.DoesNotContain("BACKUP_PATH_LIST", File.ReadAllText(FtpServer.Ini))
+        Assert.DoesNotContain("BACKUP_PATH_LIST", FtpServer.IniText())
     End Sub
 
     ' directory_create refuses an empty name; Form1 refuses forbidden characters and an existing

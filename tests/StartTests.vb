@@ -3,10 +3,6 @@ Imports System.IO
 <Collection("ftp")>
 Public Class StartTests
 
-    Private Shared Function IniText() As String
-        Return File.ReadAllText(FtpServer.Ini)
-    End Function
-
     ' Issue 2: the main window loads its resources, both image-list images among them.
     <Fact>
     Public Sub MainWindowLoadsItsImages()
@@ -43,7 +39,7 @@ Public Class StartTests
                    Assert.Equal("接続成功", main.statusBar1.Text)
                    Assert.Equal("a.txt", main.lviFolder.Items(0).Text)
                End Sub)
-        Dim text As String = IniText()
+        Dim text As String = FtpServer.IniText()
         For Each line As String In {"SETUP=1", "BACKUP_PLACE=127.0.0.1", "USER=tester", "PATH=/"}
             Assert.Contains(line & vbCrLf, text)
         Next
@@ -55,7 +51,7 @@ Public Class StartTests
     <Fact>
     Public Sub FailedStartOpensTheSetup()
         FtpServer.Reset()
-        File.WriteAllText(FtpServer.Ini, IniText().Replace("USER=tester", "USER=nobody"))
+        File.WriteAllText(FtpServer.Ini, FtpServer.IniText().Replace("USER=tester", "USER=nobody"))
         Dim setupShown As Boolean = False
         Ui.Run(Sub(main)
                    Ui.OnDialog(Of FILE_BACKUP.SET_UP)(Sub(d)
@@ -83,7 +79,7 @@ Public Class StartTests
                                                      End Sub)
                    main.バックアップ設定ToolStripMenuItem.PerformClick()
                End Sub)
-        Assert.Contains("PATH=/docs" & vbCrLf, IniText())
+        Assert.Contains("PATH=/docs" & vbCrLf, FtpServer.IniText())
     End Sub
 
     ' Job 19: closing the main window empties TMP.
