@@ -19,6 +19,7 @@ Public Class BrowseTests
                    Assert.Equal("4", rows("a.txt").SubItems(3).Text)
                    Dim log As String = main.RichTextBox1.Text
                    Assert.Contains("USER tester" & vbLf, log.Replace(vbCr, ""))
+                   Assert.Contains(vbLf & "EPSV" & vbLf, log.Replace(vbCr, ""))
                    main.RichTextBox1.Select(log.IndexOf("USER tester"), 4)
                    Assert.Equal(Color.Blue.ToArgb(), main.RichTextBox1.SelectionColor.ToArgb())
                    main.RichTextBox1.Select(log.IndexOf("230"), 3)

@@ -64,14 +64,16 @@ Namespace TKFP.Net
             Client.LegacyLogger = AddressOf Log
         End Sub
 
-        ' FluentFTP logs each command as "Command:  LINE" and each reply line as "Response: LINE"
-        ' (a reply may end with its time in brackets); the events pass on the line as on the wire.
+        ' FluentFTP logs each command as "Command:  LINE" and a reply as lines "Response: LINE" (the
+        ' last may end with its time in brackets); the events pass on each line as on the wire.
         Private Sub Log(ByVal level As FtpTraceLevel, ByVal entry As String)
             If entry.StartsWith("Command:") Then
                 RaiseEvent MessageSend(Me, New MessageArgs(entry.Substring(8).Trim() & vbCrLf))
             ElseIf entry.StartsWith("Response:") Then
-                Dim line As String = Text.RegularExpressions.Regex.Replace(entry.Substring(9).Trim(), " \[[^\]]*\]$", "")
-                RaiseEvent MessageReceive(Me, New MessageArgs(line & vbCrLf))
+                For Each line As String In entry.Split(ControlChars.Lf)
+                    line = Text.RegularExpressions.Regex.Replace(line.Substring(9).Trim(), " \[[^\]]*\]$", "")
+                    RaiseEvent MessageReceive(Me, New MessageArgs(line & vbCrLf))
+                Next
             End If
         End Sub
 
