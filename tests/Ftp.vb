@@ -16,31 +16,36 @@ Public Class FtpServer
 
     Public Sub New()
         Directory.CreateDirectory(Root)
-        ' The server's log goes to /dev/null: a pipe left unread would fill and stall the server.
+        If Listening() Then Throw New InvalidOperationException("another server listens on 127.0.0.1:21")
+        ' The server's own log is dropped.
         server = Process.Start(New ProcessStartInfo("/bin/sh", String.Format("-c ""exec /usr/bin/python3 -m pyftpdlib -i 127.0.0.1 -p 21 -w -d {0} -u {1} -P {2} 2>/dev/null""", Root, User, Password)) With {.UseShellExecute = False})
         Dim until As DateTime = DateTime.Now.AddSeconds(20)
-        Do
-            Try
-                Using client As New TcpClient("127.0.0.1", 21)
-                End Using
-                Exit Do
-            Catch ex As SocketException
-                If DateTime.Now > until OrElse server.HasExited Then Throw New InvalidOperationException("pyftpdlib did not start on 127.0.0.1:21", ex)
-                Threading.Thread.Sleep(200)
-            End Try
-        Loop
+        While Not Listening()
+            If DateTime.Now > until OrElse server.HasExited Then Throw New InvalidOperationException("pyftpdlib did not start on 127.0.0.1:21")
+            Threading.Thread.Sleep(200)
+        End While
     End Sub
+
+    Private Shared Function Listening() As Boolean
+        Try
+            Using client As New TcpClient("127.0.0.1", 21)
+            End Using
+            Return True
+        Catch ex As SocketException
+            Return False
+        End Try
+    End Function
 
     ' Empties the server's root, the local work folder and the program's log, log_dl and TMP
     ' folders, and writes SETUP.ini with the server's settings (the password encrypted as SET_UP
-    ' does), the start folder and the given [SETUP] SETUP value.
-    Public Shared Sub Reset(Optional ByVal start As String = "/", Optional ByVal setup As String = "1")
+    ' does), SETUP=1 and the given start folder.
+    Public Shared Sub Reset(Optional ByVal start As String = "/")
         For Each folder As String In {Root, Work, Local("log"), Local("log_dl"), Local("TMP")}
             If Directory.Exists(folder) Then Directory.Delete(folder, True)
             Directory.CreateDirectory(folder)
         Next
-        File.WriteAllText(Ini, String.Format("[SETUP]{0}SETUP={1}{0}[BACKUP_PLACE]{0}BACKUP_PLACE=127.0.0.1{0}[USER]{0}USER={2}{0}[PASSWORD]{0}PASSWORD={3}{0}[PATH]{0}PATH={4}{0}",
-                                             vbCrLf, setup, User, FILE_BACKUP.SET_UP.EncryptString(Password, "YOUR_ENCRYPTION_KEY"), start))
+        File.WriteAllText(Ini, String.Format("[SETUP]{0}SETUP=1{0}[BACKUP_PLACE]{0}BACKUP_PLACE=127.0.0.1{0}[USER]{0}USER={1}{0}[PASSWORD]{0}PASSWORD={2}{0}[PATH]{0}PATH={3}{0}",
+                                             vbCrLf, User, FILE_BACKUP.SET_UP.EncryptString(Password, "YOUR_ENCRYPTION_KEY"), start))
     End Sub
 
     Public Shared Function IniText() As String

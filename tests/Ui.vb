@@ -1,13 +1,11 @@
-Imports System.IO
 Imports System.Reflection
 Imports System.Threading
 
 ' Drives the program's forms on an STA thread of their own and answers its modal dialogs there:
-' each message box with Reply(its text), recorded in Messages; any other dialog with the first
+' each message box with Yes (or OK), its text recorded in Messages; any other dialog with the first
 ' queued handler for its type.
 Public Class Ui
     Public Shared Messages As New List(Of String)
-    Public Shared Reply As Func(Of String, DialogResult)
     Private Shared ReadOnly handlers As New List(Of KeyValuePair(Of Type, Action(Of Form)))
     Private Shared ReadOnly answered As New HashSet(Of Form)
 
@@ -49,7 +47,6 @@ Public Class Ui
         Messages.Clear()
         handlers.Clear()
         answered.Clear()
-        Reply = Function(text) DialogResult.Yes
         Dim failure As Exception = Nothing
         Dim finished As New ManualResetEventSlim()
         Dim onError As ThreadExceptionEventHandler = Sub(s, e) failure = If(failure, e.Exception)
@@ -91,7 +88,7 @@ Public Class Ui
                 answered.Add(f)
                 Dim text As String = CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
                 Messages.Add(text)
-                f.DialogResult = Reply(text)
+                f.DialogResult = DialogResult.Yes
                 Return
             End If
             Dim index As Integer = handlers.FindIndex(Function(h) h.Key.IsInstanceOfType(f))
