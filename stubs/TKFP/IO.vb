@@ -63,7 +63,7 @@ Namespace TKFP.IO
 
         Public ReadOnly Property Parent As DirectoryInfo
             Get
-                Return New DirectoryInfo(FtpClient, If(FullName = "/", "/", ParentPath))
+                Return New DirectoryInfo(FtpClient, ParentPath)
             End Get
         End Property
 
