@@ -36,10 +36,7 @@ Public Class BackupTests
         Ui.Run(Sub(main)
                    Ui.Start()
                    For Each attempt As Integer In {1, 2}
-                       Ui.OnDialog(Of FILE_BACKUP.PathIn)(Sub(d)
-                                                             d.TextBox1.Text = local
-                                                             d.OK_Button.PerformClick()
-                                                         End Sub)
+                       Ui.Enter(Of FILE_BACKUP.PathIn)(local)
                    Next
                    Ui.OnDialog(Of FILE_BACKUP.backup_set)(Sub(d)
                                                              Assert.Equal(local, d.backup_path.Text)

@@ -100,10 +100,7 @@ Public Class BrowseTests
         FtpServer.Reset()
         Ui.Run(Sub(main)
                    Ui.Start()
-                   Ui.OnDialog(Of FILE_BACKUP.directory_create)(Sub(d)
-                                                                   d.TextBox1.Text = "made"
-                                                                   d.OK_Button.PerformClick()
-                                                               End Sub)
+                   Ui.Enter(Of FILE_BACKUP.directory_create)("made")
                    main.ディレクトリ作成ToolStripMenuItem.PerformClick()
                    Assert.Equal("ディレクトリを作成しました", main.statusBar1.Text)
                    Assert.NotNull(Row(main, "made"))

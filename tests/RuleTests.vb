@@ -12,11 +12,7 @@ Public Class RuleTests
         Ui.Run(Sub(main)
                    Ui.Start()
                    For Each typed As String In {"", Path.Combine(FtpServer.Work, "nothing")}
-                       Dim text As String = typed
-                       Ui.OnDialog(Of FILE_BACKUP.PathIn)(Sub(d)
-                                                             d.TextBox1.Text = text
-                                                             d.OK_Button.PerformClick()
-                                                         End Sub)
+                       Ui.Enter(Of FILE_BACKUP.PathIn)(typed)
                    Next
                    Ui.OnDialog(Of FILE_BACKUP.PathIn)(Sub(d) d.Cancel_Button.PerformClick())
                    main.ToolStripButton2.PerformClick()
@@ -31,10 +27,7 @@ Public Class RuleTests
         FtpServer.Reset()
         Ui.Run(Sub(main)
                    Ui.Start()
-                   Ui.OnDialog(Of FILE_BACKUP.PathIn)(Sub(d)
-                                                         d.TextBox1.Text = FtpServer.Work
-                                                         d.OK_Button.PerformClick()
-                                                     End Sub)
+                   Ui.Enter(Of FILE_BACKUP.PathIn)(FtpServer.Work)
                    Ui.OnDialog(Of FILE_BACKUP.backup_set)(Sub(d)
                                                              d.TextBox2.Text = "/missing"
                                                              d.OK_Button.PerformClick()
@@ -56,23 +49,13 @@ Public Class RuleTests
         Ui.Run(Sub(main)
                    Ui.Start()
                    For Each typed As String In {"", "a/b"}
-                       Dim text As String = typed
-                       Ui.OnDialog(Of FILE_BACKUP.directory_create)(Sub(d)
-                                                                       d.TextBox1.Text = text
-                                                                       d.OK_Button.PerformClick()
-                                                                   End Sub)
+                       Ui.Enter(Of FILE_BACKUP.directory_create)(typed)
                    Next
                    main.ディレクトリ作成ToolStripMenuItem.PerformClick()
-                   Ui.OnDialog(Of FILE_BACKUP.directory_create)(Sub(d)
-                                                                   d.TextBox1.Text = "taken"
-                                                                   d.OK_Button.PerformClick()
-                                                               End Sub)
+                   Ui.Enter(Of FILE_BACKUP.directory_create)("taken")
                    main.ディレクトリ作成ToolStripMenuItem.PerformClick()
                    main.lviFolder.Items(0).Selected = True
-                   Ui.OnDialog(Of FILE_BACKUP.Rename)(Sub(d)
-                                                         d.TextBox1.Text = "x/y"
-                                                         d.OK_Button.PerformClick()
-                                                     End Sub)
+                   Ui.Enter(Of FILE_BACKUP.Rename)("x/y")
                    main.名称変更ToolStripMenuItem.PerformClick()
                    Assert.Equal({"フォルダ名を入力してください", "使用禁止文字が使用されています", "同じディレクトリ名が存在します", "使用禁止文字が使用されています"}, Ui.Messages)
                End Sub)

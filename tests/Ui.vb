@@ -14,6 +14,14 @@ Public Class Ui
         handlers.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) handle(DirectCast(f, T))))
     End Sub
 
+    ' Answers the next dialog of type T by typing text into its TextBox1 and pressing its OK_Button.
+    Public Shared Sub Enter(Of T As Form)(ByVal text As String)
+        OnDialog(Of T)(Sub(d)
+                           d.Controls.Find("TextBox1", True).Single().Text = text
+                           DirectCast(d.Controls.Find("OK_Button", True).Single(), Button).PerformClick()
+                       End Sub)
+    End Sub
+
     ' Answers the next folder browser with folder, as a user choosing it would.
     Public Shared Sub ChooseFolder(ByVal folder As String)
         Dim formType As Type = GetType(CommonDialog).GetNestedType("DialogForm", BindingFlags.NonPublic)

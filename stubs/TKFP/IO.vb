@@ -100,7 +100,7 @@ Namespace TKFP.IO
 
         ' Throws when the name exists.
         Public Sub Create()
-            If Client.DirectoryExists(FullName) OrElse Client.FileExists(FullName.TrimEnd("/"c)) Then
+            If Exists OrElse Client.FileExists(FullName.TrimEnd("/"c)) Then
                 Throw New System.IO.IOException(FullName & " exists")
             End If
             Client.CreateDirectory(FullName)
