@@ -22,7 +22,7 @@ Public Class BackUpItem_property
             'Write
             inifile.SetProfileString("BACKUP_PATH_LIST_SAVE", Label4.Text, TextBox2.Text)
             inifile.SetProfileString("BACKUP_PATH_LIST_TITLE", Label4.Text, TextBox3.Text.Replace(vbNewLine, "\n"))
-            inifile.SetProfileString("BACKUP_PATH_LIST_NOTE", Label4.Text, TextBox1.Text.Replace(vbNewLine, "\n"))
+            inifile.SetProfileString("BACKUP_PATH_LIST_NOTE", Label4.Text, TextBox1.Text.Replace(Environment.NewLine, "\n"))
 
             DialogResult = Windows.Forms.DialogResult.OK
             Me.Close()
@@ -73,7 +73,7 @@ Public Class BackUpItem_property
 
         'Init Textbox
         Me.TextBox2.Text = inifile.GetProfileString("BACKUP_PATH_LIST_SAVE", Me.Label4.Text, "*")
-        Me.TextBox1.Text = inifile.GetProfileString("BACKUP_PATH_LIST_NOTE", Me.Label4.Text, "*").Replace("\n", vbNewLine)
+        Me.TextBox1.Text = inifile.GetProfileString("BACKUP_PATH_LIST_NOTE", Me.Label4.Text, "*").Replace("\n", Environment.NewLine)
         Me.TextBox3.Text = inifile.GetProfileString("BACKUP_PATH_LIST_TITLE", Me.Label4.Text, "*")
 
     End Sub

@@ -50,7 +50,7 @@ Public Class backup_set
 			sfh.SetProfileString("BACKUP_PATH_LIST_TITLE", backup_path.Text, TextBox3.Text.Replace(vbNewLine, "\n"))
 
 			'備考書き込み
-			sfh.SetProfileString("BACKUP_PATH_LIST_NOTE", backup_path.Text, TextBox1.Text.Replace(vbNewLine, "\n"))
+			sfh.SetProfileString("BACKUP_PATH_LIST_NOTE", backup_path.Text, TextBox1.Text.Replace(Environment.NewLine, "\n"))
 
 			'Dialogに戻る
 			Me.DialogResult = DialogResult.OK

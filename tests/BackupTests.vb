@@ -42,7 +42,7 @@ Public Class BackupTests
                                                              Assert.Equal(local, d.backup_path.Text)
                                                              Assert.Equal("/", d.TextBox2.Text)
                                                              d.TextBox3.Text = "写真"
-                                                             d.TextBox1.Text = "メモ"
+                                                             d.TextBox1.Text = "メモ" & Environment.NewLine & "二行目"
                                                              d.OK_Button.PerformClick()
                                                          End Sub)
                    main.ToolStripButton2.PerformClick()
@@ -53,7 +53,7 @@ Public Class BackupTests
                    Assert.Single(main.ListView1.Items)
                End Sub)
         Dim text As String = FtpServer.IniText()
-        For Each line As String In {"BACKUP_PATH1=" & local, local & "=/", local & "=写真", local & "=メモ"}
+        For Each line As String In {"BACKUP_PATH1=" & local, local & "=/", local & "=写真", local & "=メモ\n二行目"}
             Assert.Contains(line & vbCrLf, text)
         Next
     End Sub
@@ -74,22 +74,25 @@ Public Class BackupTests
         Assert.DoesNotContain("/drop=/" & vbCrLf, FtpServer.IniText())
     End Sub
 
-    ' Job 13: the property dialog shows an entry's destination, title and note and rewrites them,
-    ' leaving one row for the path.
+    ' Job 13: the property dialog shows an entry's destination, title and note (its lines as lines)
+    ' and rewrites them, a line added in the box kept on the note's one row, leaving one row for the path.
     <Fact>
     Public Sub EditBackupEntryProperties()
         FtpServer.Reset()
         Directory.CreateDirectory(Path.Combine(FtpServer.Root, "elsewhere"))
         AddEntry(1, "/src", "/", "old title")
+        FtpServer.Seed("BACKUP_PATH_LIST_NOTE", "/src", "first\nsecond")
         Ui.Run(Sub(main)
                    Ui.Start()
                    main.ListView1.Items(0).Selected = True
                    Dim shown As FILE_BACKUP.BackUpItem_property = Nothing
                    Ui.OnDialog(Of FILE_BACKUP.BackUpItem_property)(Sub(d)
                                                                       shown = d
-                                                                      Assert.Equal({"/", "old title", "note old title"}, {d.TextBox2.Text, d.TextBox3.Text, d.TextBox1.Text})
+                                                                      Assert.Equal({"/", "old title"}, {d.TextBox2.Text, d.TextBox3.Text})
+                                                                      Assert.Equal({"first", "second"}, d.TextBox1.Lines)
                                                                       d.TextBox2.Text = "/elsewhere"
                                                                       d.TextBox3.Text = "new title"
+                                                                      d.TextBox1.AppendText(Environment.NewLine & "third")
                                                                       d.OK_Button.PerformClick()
                                                                   End Sub)
                    main.プロパティToolStripMenuItem.PerformClick()
@@ -98,6 +101,7 @@ Public Class BackupTests
         Dim text As String = FtpServer.IniText()
         Assert.Contains("/src=/elsewhere" & vbCrLf, text)
         Assert.Contains("/src=new title" & vbCrLf, text)
+        Assert.Contains("/src=first\nsecond\nthird" & vbCrLf, text)
         Assert.Single(text.Split({vbCrLf}, StringSplitOptions.None).Where(Function(l) l.EndsWith("=/src")))
     End Sub
 
