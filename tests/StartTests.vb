@@ -22,19 +22,19 @@ Public Class StartTests
         File.Copy(Path.Combine(Directory.GetCurrentDirectory(), "..", "..", "..", "..", "src", "SETUP.ini"), FtpServer.Ini, True)
         FtpServer.Put(FtpServer.Root, "a.txt")
         Ui.Run(Sub(main)
-                   For Each password As String In {"wrong", FtpServer.Password}
-                       Dim typed As String = password
+                   For Each logon As String() In {({"", FtpServer.Password}), ({FtpServer.User, "wrong"}), ({FtpServer.User, FtpServer.Password})}
+                       Dim typed As String() = logon
                        Ui.OnDialog(Of FILE_BACKUP.SET_UP)(Sub(d)
                                                              d.ホスト.Text = "127.0.0.1"
-                                                             d.ユーザー.Text = FtpServer.User
-                                                             d.パスワード.Text = typed
+                                                             d.ユーザー.Text = typed(0)
+                                                             d.パスワード.Text = typed(1)
                                                              d.TextBox1.Text = "/"
                                                              d.OK.PerformClick()
                                                          End Sub)
                    Next
                    Ui.Start()
                    Assert.Equal("接続設定画面に進みます", Ui.Messages(0))
-                   Assert.Contains("接続に失敗しました" & vbCrLf & vbCrLf & "設定情報を見直してください", Ui.Messages)
+                   Assert.Equal(2, Ui.Messages.Where(Function(m) m = "接続に失敗しました" & vbCrLf & vbCrLf & "設定情報を見直してください").Count())
                    Assert.Contains("設定を変更しました", Ui.Messages)
                    Assert.Equal("接続成功", main.statusBar1.Text)
                    Assert.Equal("a.txt", main.lviFolder.Items(0).Text)

@@ -57,7 +57,8 @@ Namespace TKFP.Net
         Public Event MessageReceive(ByVal sender As Object, ByVal e As MessageArgs)
 
         Public Sub New(ByVal logon As BasicFtpLogon, ByVal host As String, ByVal port As Integer)
-            Client = New FluentFTP.FtpClient(host, logon.User, logon.Password, port)
+            Client = New FluentFTP.FtpClient(host, port)
+            Client.Credentials = New System.Net.NetworkCredential(logon.User, logon.Password)
             Client.Config.LogHost = True
             Client.Config.LogUserName = True
             Client.Config.LogPassword = True
