@@ -62,6 +62,8 @@ Public Class BackUpItem_property
             Return True
         Catch ex As Exception
             Return False
+        Finally
+            FtpClient.Close()
         End Try
     End Function
 
@@ -69,7 +71,11 @@ Public Class BackUpItem_property
         Dim inifile As New IniFileHandler("SETUP.ini")
         Me.target = inifile.GetProfileString("BACKUP_PLACE", "BACKUP_PLACE", "*")
         Me.user = inifile.GetProfileString("USER", "USER", "*")
-        Me.password = DecryptString(inifile.GetProfileString("PASSWORD", "PASSWORD", "*"), "YOUR_ENCRYPTION_KEY")
+        Try
+            Me.password = DecryptString(inifile.GetProfileString("PASSWORD", "PASSWORD", "*"), "YOUR_ENCRYPTION_KEY")
+        Catch ex As Exception
+            Me.password = ""
+        End Try
 
         'Init Textbox
         Me.TextBox2.Text = inifile.GetProfileString("BACKUP_PATH_LIST_SAVE", Me.Label4.Text, "*")

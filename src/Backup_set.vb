@@ -106,6 +106,8 @@ Public Class backup_set
 
 				'いなければ終了
 				Return False
+			Finally
+				FtpClient.Close()
 			End Try
 
 			Return True
@@ -119,7 +121,11 @@ Public Class backup_set
 		Dim sfh As New IniFileHandler("SETUP.ini")
 		target = sfh("BACKUP_PLACE", "BACKUP_PLACE", "*")
 		user = sfh("USER", "USER", "*")
-		password = DecryptString(sfh("PASSWORD", "PASSWORD", "*"), "YOUR_ENCRYPTION_KEY")
+		Try
+			password = DecryptString(sfh("PASSWORD", "PASSWORD", "*"), "YOUR_ENCRYPTION_KEY")
+		Catch ex As Exception
+			password = ""
+		End Try
 
 	End Sub
 

@@ -31,9 +31,8 @@ Public Class Form1
             If (setupForm.DialogResult = Windows.Forms.DialogResult.OK) Then
                 ini_handler.SetProfileString("SETUP", "SETUP", "1")
                 Call Form1_Load(sender, e)
-            Else
-                Exit Sub
             End If
+            Exit Sub
         End If
         Dim isConnected As Boolean = Me.Connect()
         If (isConnected = False) Then

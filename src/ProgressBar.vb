@@ -59,7 +59,6 @@ Public Class ProgressBar
             Select Case Str_pt
 
                 Case "アップロード"
-                    UORD = False
                     BackgroundWorker1.RunWorkerAsync()
 
                 Case "リジュームアップロード"
@@ -71,7 +70,6 @@ Public Class ProgressBar
                     BackgroundWorker3.RunWorkerAsync()
 
                 Case "ダウンロード"
-                    UORD = True
                     BackgroundWorker4.RunWorkerAsync()
 
                 Case "リジュームダウンロード"
@@ -87,11 +85,6 @@ Public Class ProgressBar
         End If
 
     End Sub
-    ''' <summary>
-    ''' UORD picks the folder CancelBackup reads: False selects log (uploads) and True selects
-    ''' log_dl (downloads). The resume workers set it themselves.
-    ''' </summary>
-    Private UORD As Boolean
     Private Sub BackgroundWorker1_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
         Dim str2 As String = ""
         Dim count_d As Integer
@@ -158,7 +151,7 @@ Public Class ProgressBar
                 For Each f_p In folder_paths
                     file_paths_l = ((System.IO.Directory.GetFiles(f_p, "*", SearchOption.TopDirectoryOnly)))
 
-                    file_up = Modoshisaki(i) & "/" & Path.GetFileName(f_p.Replace(target_d, "")).Replace("\", "/")
+                    file_up = Modoshisaki(i) & f_p.Replace(target_d, "").Replace("\", "/")
 
                     For Each f_n In file_paths_l
 
@@ -214,6 +207,9 @@ Public Class ProgressBar
 
                 folder_p_directoryInfo = New TKFP.IO.DirectoryInfo(FtpClient, Modoshisaki(i))
                 Threading.Thread.Sleep(100)
+                ' sw starts empty for each row, so a cancel before the root folder exists writes no
+                ' record of an earlier row into this row's log.
+                sw = ""
                 '子フォルダを作成
                 If cancel_flg = False Then
                     Try
@@ -417,7 +413,6 @@ Public Class ProgressBar
     End Sub
     Private Sub BackgroundWorker2_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker2.DoWork
         sw = ""
-        UORD = False
 
         Dim count_d As Integer
 
@@ -426,6 +421,7 @@ Public Class ProgressBar
         logstr = logfiles
         For logs = 0 To logfiles.Length - 1
             sw = ""
+            logstr_i = logs
             count_d = 0
             '　ログファイル取得→ログ内容、ログパースに分割→パースする
             Dim sr As New System.IO.StreamReader(logfiles(logs), System.Text.Encoding.GetEncoding(65001))
@@ -524,7 +520,7 @@ Public Class ProgressBar
                             Dim up_tf As String = temp(j + 2)
                             ' Dropping the file name leaves the remote folder. The local file name
                             ' is then appended to form the upload path.
-                            up_tf = up_tf.Replace(Path.GetFileName(up_tf), "")                  '運営側は直下しかみない
+                            up_tf = up_tf.Substring(0, up_tf.Length - Path.GetFileName(up_tf).Length)                  '運営側は直下しかみない
                             r = New TKFP.IO.DirectoryInfo(FtpClient, up_tf)
                             Dim FileInfo_s As System.IO.FileInfo = New System.IO.FileInfo(temp(j).Replace(temp(j).Substring(0, 2), ""))
                             Dim file_path_up As String = r.FullName & FileInfo_s.Name
@@ -673,6 +669,7 @@ Public Class ProgressBar
 
                         ' Deletion keeps no log, so a cancelled delete leaves nothing for a later
                         ' run to resume.
+                        FtpClient.Close()
                         Exit Sub
                     End If
 
@@ -685,6 +682,7 @@ Public Class ProgressBar
                             l.Add(dir2)
                         Else
 
+                            FtpClient.Close()
                             Exit Sub
                         End If
                     Next
@@ -712,6 +710,7 @@ Public Class ProgressBar
                             End If
                         Else
 
+                            FtpClient.Close()
                             Exit Sub
                         End If
                     Next
@@ -738,6 +737,7 @@ Public Class ProgressBar
 
                     Else
 
+                        FtpClient.Close()
                         Exit Sub
                     End If
 
@@ -1029,11 +1029,11 @@ Public Class ProgressBar
         Dim uf As TKFP.IO.FileInfo
         count_d = 0
 
-        UORD = True
         Dim logfiles() As String = System.IO.Directory.GetFiles(System.IO.Directory.GetCurrentDirectory() & "\log_dl")
         logstr = logfiles
         For logs = 0 To logfiles.Length - 1
             sw = ""
+            logstr_i = logs
             count_d = 0
             '　ログファイル取得　空白なしに指定
 
@@ -1283,13 +1283,6 @@ Public Class ProgressBar
         Dim sw_rn() As String
         Dim sr As System.IO.StreamReader
         Dim resu As String
-        Dim logfiles() As String
-        If UORD = False Then
-            logfiles = System.IO.Directory.GetFiles(System.IO.Directory.GetCurrentDirectory() & "\log")
-        Else
-            logfiles = System.IO.Directory.GetFiles(System.IO.Directory.GetCurrentDirectory() & "\log_dl")
-        End If
-        logstr = logfiles
         'ログの読み込み
         sr = New System.IO.StreamReader(logstr(logstr_i), System.Text.Encoding.GetEncoding(65001))
         resu = sr.ReadToEnd

@@ -56,6 +56,8 @@ Public Class SET_UP
                 Return True
             Catch ex As Exception
                 Return False
+            Finally
+                FtpClient.Close()
             End Try
         Catch ex As Exception
             FtpClient.Close()

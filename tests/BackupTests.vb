@@ -82,27 +82,41 @@ Public Class BackupTests
         Directory.CreateDirectory(Path.Combine(FtpServer.Root, "elsewhere"))
         AddEntry(1, "/src", "/", "old title")
         FtpServer.Seed("BACKUP_PATH_LIST_NOTE", "/src", "first\nsecond")
+        EditFirstEntry(Sub(d)
+                           Assert.Equal({"/", "old title"}, {d.TextBox2.Text, d.TextBox3.Text})
+                           Assert.Equal({"first", "second"}, d.TextBox1.Lines)
+                           d.TextBox2.Text = "/elsewhere"
+                           d.TextBox3.Text = "new title"
+                           d.TextBox1.AppendText(Environment.NewLine & "third")
+                           d.OK_Button.PerformClick()
+                       End Sub)
+        Dim text As String = FtpServer.IniText()
+        Assert.Contains("/src=/elsewhere" & vbCrLf, text)
+        Assert.Contains("/src=new title" & vbCrLf, text)
+        Assert.Contains("/src=first\nsecond\nthird" & vbCrLf, text)
+        Assert.Single(text.Split({vbCrLf}, StringSplitOptions.None).Where(Function(l) l.EndsWith("=/src")))
+        ' Settings that hold no password, for an anonymous login, still open the dialog.
+        File.WriteAllText(FtpServer.Ini, System.Text.RegularExpressions.Regex.Replace(text, "\[PASSWORD\]\r\nPASSWORD=.*\r\n", "").Replace("USER=tester", "USER=anonymous"))
+        EditFirstEntry(Sub(d)
+                           Assert.Equal("/elsewhere", d.TextBox2.Text)
+                           d.Cancel_Button.PerformClick()
+                       End Sub)
+    End Sub
+
+    ' Starts the main window, opens the property dialog of the list's first entry from its menu,
+    ' answers it with handle and waits until it is closed.
+    Private Shared Sub EditFirstEntry(ByVal handle As Action(Of FILE_BACKUP.BackUpItem_property))
         Ui.Run(Sub(main)
                    Ui.Start()
                    main.ListView1.Items(0).Selected = True
                    Dim shown As FILE_BACKUP.BackUpItem_property = Nothing
                    Ui.OnDialog(Of FILE_BACKUP.BackUpItem_property)(Sub(d)
                                                                       shown = d
-                                                                      Assert.Equal({"/", "old title"}, {d.TextBox2.Text, d.TextBox3.Text})
-                                                                      Assert.Equal({"first", "second"}, d.TextBox1.Lines)
-                                                                      d.TextBox2.Text = "/elsewhere"
-                                                                      d.TextBox3.Text = "new title"
-                                                                      d.TextBox1.AppendText(Environment.NewLine & "third")
-                                                                      d.OK_Button.PerformClick()
+                                                                      handle(d)
                                                                   End Sub)
                    main.プロパティToolStripMenuItem.PerformClick()
                    Ui.WaitFor(Function() shown IsNot Nothing AndAlso shown.IsDisposed)
                End Sub)
-        Dim text As String = FtpServer.IniText()
-        Assert.Contains("/src=/elsewhere" & vbCrLf, text)
-        Assert.Contains("/src=new title" & vbCrLf, text)
-        Assert.Contains("/src=first\nsecond\nthird" & vbCrLf, text)
-        Assert.Single(text.Split({vbCrLf}, StringSplitOptions.None).Where(Function(l) l.EndsWith("=/src")))
     End Sub
 
     ' Job 14: each checked folder goes up with its subfolders and files into destination/NAME_date,
@@ -194,6 +208,37 @@ Public Class BackupTests
                End Sub)
     End Sub
 
+    ' Starts a backup of the checked folders, presses キャンセル once ready holds and returns the one
+    ' log that is left.
+    Private Shared Function CancelledBackupLog(ByVal ready As Func(Of FILE_BACKUP.ProgressBar, Boolean), ByVal ParamArray folders As String()) As String
+        Dim log As String = Nothing
+        Ui.Run(Sub(main)
+                   Ui.Start()
+                   For Each folder As String In folders
+                       Check(main.ListView1, folder)
+                   Next
+                   Ui.OnDialog(Of FILE_BACKUP.ProgressBar)(Sub(d)
+                                                              Ui.WaitFor(Function() ready(d))
+                                                              d.Button1.PerformClick()
+                                                          End Sub)
+                   main.ToolStripButton4.PerformClick()
+                   Assert.Contains("アップロードが中断されました", Ui.Messages)
+                   log = File.ReadAllText(Directory.GetFiles(FtpServer.Local("log")).Single())
+               End Sub)
+        Return log
+    End Function
+
+    ' Starts a backup of folder, which the start offers to resume from the log.
+    Private Shared Sub ResumeBackup(ByVal folder As String)
+        Ui.Run(Sub(main)
+                   Ui.Start()
+                   Check(main.ListView1, folder)
+                   main.ToolStripButton4.PerformClick()
+                   Assert.Contains("前回の続きからバックアップを開始しますか？", Ui.Messages)
+                   Assert.Equal("バックアップ完了", main.statusBar1.Text)
+               End Sub)
+    End Sub
+
     ' Job 15: キャンセル stops the backup before its next item and rewrites the log; the resume that
     ' start offers uploads only what is left.
     <Fact>
@@ -204,18 +249,7 @@ Public Class BackupTests
             FtpServer.Put(local, String.Format("f{0:000}.txt", n), n.ToString())
         Next
         AddEntry(1, local, "/", "many")
-        Dim log As String = Nothing
-        Ui.Run(Sub(main)
-                   Ui.Start()
-                   Check(main.ListView1, local)
-                   Ui.OnDialog(Of FILE_BACKUP.ProgressBar)(Sub(d)
-                                                              Ui.WaitFor(Function() d.Button1.Enabled AndAlso Directory.GetDirectories(FtpServer.Root, "many_*").Any(Function(f) Directory.GetFiles(f).Length >= 5))
-                                                              d.Button1.PerformClick()
-                                                          End Sub)
-                   main.ToolStripButton4.PerformClick()
-                   Assert.Contains("アップロードが中断されました", Ui.Messages)
-                   log = File.ReadAllText(Directory.GetFiles(FtpServer.Local("log")).Single())
-               End Sub)
+        Dim log As String = CancelledBackupLog(Function(d) d.Button1.Enabled AndAlso Directory.GetDirectories(FtpServer.Root, "many_*").Any(Function(f) Directory.GetFiles(f).Length >= 5), local)
         Dim uploaded As String = Directory.GetDirectories(FtpServer.Root, "many_*").Single()
         Dim done As String() = Directory.GetFiles(uploaded)
         Assert.InRange(done.Length, 1, 59)
@@ -223,16 +257,29 @@ Public Class BackupTests
         Assert.Contains("0," & Path.Combine(local, "f060.txt") & vbCrLf, log)
         ' A file the cancelled run uploaded is removed on the server: the resume must not send it again.
         File.Delete(done(0))
-        Ui.Run(Sub(main)
-                   Ui.Start()
-                   Check(main.ListView1, local)
-                   main.ToolStripButton4.PerformClick()
-                   Assert.Contains("前回の続きからバックアップを開始しますか？", Ui.Messages)
-                   Assert.Equal("バックアップ完了", main.statusBar1.Text)
-               End Sub)
+        ResumeBackup(local)
         Assert.Equal(59, Directory.GetFiles(uploaded).Length)
         Assert.False(File.Exists(done(0)))
         Assert.Equal("60", File.ReadAllText(Path.Combine(uploaded, "f060.txt")))
         Assert.Empty(Directory.GetFiles(FtpServer.Local("log")))
+    End Sub
+
+    ' Job 15, a cancel as the second row starts: the first row is done, the second row's log stays
+    ' whole (its subfolder's files under their folders) and the resume puts them in place.
+    <Fact>
+    Public Sub CancelBetweenRowsKeepsTheNextRowsLog()
+        FtpServer.Reset()
+        Dim first As String = Path.Combine(FtpServer.Work, "first")
+        Dim second As String = Path.Combine(FtpServer.Work, "second")
+        FtpServer.Put(first, "one.txt")
+        FtpServer.Put(Path.Combine(second, "a", "b"), "deep.txt", "deep")
+        AddEntry(1, first, "/", "first")
+        AddEntry(2, second, "/", "second")
+        Dim log As String = CancelledBackupLog(Function(d) d.Label1.Text.StartsWith(second), first, second)
+        Assert.StartsWith("0," & second & vbCrLf, log)
+        Assert.DoesNotContain(vbCrLf & "1,", log)
+        ResumeBackup(second)
+        Assert.Single(Directory.GetFiles(Directory.GetDirectories(FtpServer.Root, "first_*").Single()))
+        Assert.Equal("deep", File.ReadAllText(Path.Combine(Directory.GetDirectories(FtpServer.Root, "second_*").Single(), "a", "b", "deep.txt")))
     End Sub
 End Class

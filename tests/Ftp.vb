@@ -17,8 +17,10 @@ Public Class FtpServer
     Public Sub New()
         Directory.CreateDirectory(Root)
         If Listening() Then Throw New InvalidOperationException("another server listens on 127.0.0.1:21")
-        ' The server's own log is dropped.
-        server = Process.Start(New ProcessStartInfo("/bin/sh", String.Format("-c ""exec /usr/bin/python3 -m pyftpdlib -i 127.0.0.1 -p 21 -w -d {0} -u {1} -P {2} 2>/dev/null""", Root, User, Password)) With {.UseShellExecute = False})
+        ' pyftpdlib's server with the tests' user and, for settings that hold no password, read-only
+        ' anonymous logins. The server's own log is dropped.
+        Dim script As String = "import sys;from pyftpdlib import authorizers,handlers,servers;a=authorizers.DummyAuthorizer();a.add_user(*sys.argv[1:4],perm=sys.argv[4]);a.add_anonymous(sys.argv[3]);handlers.FTPHandler.authorizer=a;servers.FTPServer((sys.argv[5],21),handlers.FTPHandler).serve_forever()"
+        server = Process.Start(New ProcessStartInfo("/bin/sh", String.Format("-c ""exec /usr/bin/python3 -c '{0}' {1} {2} {3} elradfmwMT 127.0.0.1 2>/dev/null""", script, User, Password, Root)) With {.UseShellExecute = False})
         Dim until As DateTime = DateTime.Now.AddSeconds(20)
         While Not Listening()
             If DateTime.Now > until OrElse server.HasExited Then Throw New InvalidOperationException("pyftpdlib did not start on 127.0.0.1:21")

@@ -15,7 +15,7 @@ Public Class StartTests
     End Sub
 
     ' Job 1: the shipped SETUP.ini leads to the setup screen; a refused login keeps it open; the
-    ' right settings are saved, SETUP becomes 1 and the start folder is listed.
+    ' right settings are saved, SETUP becomes 1 and the start folder is listed over one login.
     <Fact>
     Public Sub FirstStartRunsTheSetup()
         FtpServer.Reset()
@@ -38,6 +38,7 @@ Public Class StartTests
                    Assert.Contains("設定を変更しました", Ui.Messages)
                    Assert.Equal("接続成功", main.statusBar1.Text)
                    Assert.Equal("a.txt", main.lviFolder.Items(0).Text)
+                   Assert.Equal(1, System.Text.RegularExpressions.Regex.Matches(main.RichTextBox1.Text, "USER " & FtpServer.User).Count)
                End Sub)
         Dim text As String = FtpServer.IniText()
         For Each line As String In {"SETUP=1", "BACKUP_PLACE=127.0.0.1", "USER=tester", "PATH=/"}
