@@ -26,7 +26,7 @@ Public Class BackupTests
         Return list.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray()
     End Function
 
-    ' Job 11: PathIn then backup_set add a local folder with its destination, title and note; the
+    ' PathIn then backup_set add a local folder with its destination, title and note; the
     ' same path twice is refused.
     <Fact>
     Public Sub AddToTheBackupList()
@@ -58,7 +58,7 @@ Public Class BackupTests
         Next
     End Sub
 
-    ' Job 12: the checked entries leave SETUP.ini and the list.
+    ' The checked entries leave SETUP.ini and the list.
     <Fact>
     Public Sub RemoveFromTheBackupList()
         FtpServer.Reset()
@@ -74,7 +74,7 @@ Public Class BackupTests
         Assert.DoesNotContain("/drop=/" & vbCrLf, FtpServer.IniText())
     End Sub
 
-    ' Job 13: the property dialog shows an entry's destination, title and note (its lines as lines)
+    ' The property dialog shows an entry's destination, title and note (its lines as lines)
     ' and rewrites them, a line added in the box kept on the note's one row, leaving one row for the path.
     <Fact>
     Public Sub EditBackupEntryProperties()
@@ -119,7 +119,7 @@ Public Class BackupTests
                End Sub)
     End Sub
 
-    ' Job 14: each checked folder goes up with its subfolders and files into destination/NAME_date,
+    ' Each checked folder goes up with its subfolders and files into destination/NAME_date,
     ' a restore-list entry is added, the log is gone at the end, and a missing folder is reported.
     <Fact>
     Public Sub RunABackup()
@@ -149,7 +149,7 @@ Public Class BackupTests
         Assert.Empty(Directory.GetFiles(FtpServer.Local("log")))
     End Sub
 
-    ' Job 16: the checked backups are downloaded into the chosen local folder.
+    ' The checked backups are downloaded into the chosen local folder.
     <Fact>
     Public Sub RestoreABackup()
         FtpServer.Reset()
@@ -169,7 +169,7 @@ Public Class BackupTests
         Assert.Equal("in", File.ReadAllText(Path.Combine(FtpServer.Work, "work_20260101000000", "a", "in.txt")))
     End Sub
 
-    ' Job 17: the checked entries leave SETUP.ini and the restore list.
+    ' The checked entries leave SETUP.ini and the restore list.
     <Fact>
     Public Sub RemoveFromTheRestoreList()
         FtpServer.Reset()
@@ -185,7 +185,7 @@ Public Class BackupTests
         Assert.DoesNotContain("drop_20260101000000", FtpServer.IniText())
     End Sub
 
-    ' Job 18: the toolbar buttons follow the tab and the checked items.
+    ' The toolbar buttons follow the tab and the checked items.
     <Fact>
     Public Sub ButtonsFollowTabsAndChecks()
         FtpServer.Reset()
@@ -239,7 +239,7 @@ Public Class BackupTests
                End Sub)
     End Sub
 
-    ' Job 15: キャンセル stops the backup before its next item and rewrites the log; the resume that
+    ' キャンセル stops the backup before its next item and rewrites the log; the resume that
     ' start offers uploads only what is left.
     <Fact>
     Public Sub CancelledBackupResumesWithWhatIsLeft()
@@ -264,7 +264,7 @@ Public Class BackupTests
         Assert.Empty(Directory.GetFiles(FtpServer.Local("log")))
     End Sub
 
-    ' Job 15, a cancel as the second row starts: the first row is done, the second row's log stays
+    ' A cancel as the second row starts: the first row is done, the second row's log stays
     ' whole (its subfolder's files under their folders) and the resume puts them in place.
     <Fact>
     Public Sub CancelBetweenRowsKeepsTheNextRowsLog()

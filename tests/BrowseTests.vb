@@ -3,7 +3,7 @@ Imports System.IO
 <Collection("ftp")>
 Public Class BrowseTests
 
-    ' Job 2: with saved settings the start connects, lists the start folder and logs the FTP
+    ' With saved settings the start connects, lists the start folder and logs the FTP
     ' conversation.
     <Fact>
     Public Sub StartListsTheFolderAndLogsTheConversation()
@@ -37,7 +37,7 @@ Public Class BrowseTests
         Next
     End Sub
 
-    ' Job 4: a double-click enters a folder, the up button goes back, and it is disabled at /home/.
+    ' A double-click enters a folder, the up button goes back, and it is disabled at /home/.
     <Fact>
     Public Sub BrowseIntoAFolderAndBackUp()
         FtpServer.Reset("/home")
@@ -58,7 +58,7 @@ Public Class BrowseTests
                End Sub)
     End Sub
 
-    ' Job 5: a double-click on a file downloads it into TMP and opens it; with no associated
+    ' A double-click on a file downloads it into TMP and opens it; with no associated
     ' program the extension is named.
     <Fact>
     Public Sub OpenARemoteFile()
@@ -73,7 +73,7 @@ Public Class BrowseTests
                End Sub)
     End Sub
 
-    ' Job 6: a dropped file goes into the current folder after a confirmation; a dropped folder
+    ' A dropped file goes into the current folder after a confirmation; a dropped folder
     ' goes up like a backup, into a dated folder.
     <Fact>
     Public Sub UploadByDragAndDrop()
@@ -94,7 +94,7 @@ Public Class BrowseTests
         Assert.Equal("deep text", File.ReadAllText(Path.Combine(uploaded, "deep", "d.txt")))
     End Sub
 
-    ' Job 7: the context menu creates a folder in the current folder.
+    ' The context menu creates a folder in the current folder.
     <Fact>
     Public Sub CreateARemoteFolder()
         FtpServer.Reset()
@@ -108,7 +108,7 @@ Public Class BrowseTests
         Assert.True(Directory.Exists(Path.Combine(FtpServer.Root, "made")))
     End Sub
 
-    ' Job 8: the Rename dialog renames the selected file or folder.
+    ' The Rename dialog renames the selected file or folder.
     <Fact>
     Public Sub RenameAFileAndAFolder()
         FtpServer.Reset()
@@ -133,7 +133,7 @@ Public Class BrowseTests
         Assert.False(Directory.Exists(Path.Combine(FtpServer.Root, "olddir")))
     End Sub
 
-    ' Job 9: the selected files and folders, with all they hold, are deleted after a confirmation.
+    ' The selected files and folders, with all they hold, are deleted after a confirmation.
     <Fact>
     Public Sub DeleteFilesAndFolders()
         FtpServer.Reset()
@@ -151,7 +151,7 @@ Public Class BrowseTests
         Assert.Equal({"stays.txt"}, Directory.GetFileSystemEntries(FtpServer.Root).Select(Function(p) Path.GetFileName(p)))
     End Sub
 
-    ' Job 10: the selected items are downloaded into the chosen local folder.
+    ' The selected items are downloaded into the chosen local folder.
     <Fact>
     Public Sub DownloadIntoAChosenFolder()
         FtpServer.Reset()
@@ -171,7 +171,7 @@ Public Class BrowseTests
         Assert.Empty(Directory.GetFiles(FtpServer.Local("log_dl")))
     End Sub
 
-    ' Job 10, resume: a cancelled download leaves its log in log_dl; the next download offers to
+    ' A cancelled download leaves its log in log_dl; the next download offers to
     ' resume it and fetches what is left.
     <Fact>
     Public Sub CancelledDownloadResumes()

@@ -3,7 +3,7 @@ Imports System.IO
 <Collection("ftp")>
 Public Class StartTests
 
-    ' Issue 2: the main window loads its resources, both image-list images among them.
+    ' The main window loads its resources, both image-list images among them.
     <Fact>
     Public Sub MainWindowLoadsItsImages()
         FtpServer.Reset()
@@ -14,7 +14,7 @@ Public Class StartTests
                End Sub)
     End Sub
 
-    ' Job 1: the shipped SETUP.ini leads to the setup screen; a refused login keeps it open; the
+    ' The shipped SETUP.ini leads to the setup screen; a refused login keeps it open; the
     ' right settings are saved, SETUP becomes 1 and the start folder is listed over one login.
     <Fact>
     Public Sub FirstStartRunsTheSetup()
@@ -48,7 +48,7 @@ Public Class StartTests
         Assert.Equal(FtpServer.Password, FILE_BACKUP.SET_UP.DecryptString(saved, "YOUR_ENCRYPTION_KEY"))
     End Sub
 
-    ' Job 2, failure: a refused login with saved settings says so, then opens the setup screen.
+    ' A refused login with saved settings says so, then opens the setup screen.
     <Fact>
     Public Sub FailedStartOpensTheSetup()
         FtpServer.Reset()
@@ -66,7 +66,7 @@ Public Class StartTests
         Assert.True(setupShown)
     End Sub
 
-    ' Job 3: the settings menu opens the setup screen with the current values; OK saves the change.
+    ' The settings menu opens the setup screen with the current values; OK saves the change.
     <Fact>
     Public Sub ChangeTheSettings()
         FtpServer.Reset()
@@ -83,7 +83,7 @@ Public Class StartTests
         Assert.Contains("PATH=/docs" & vbCrLf, FtpServer.IniText())
     End Sub
 
-    ' Job 19: closing the main window empties TMP.
+    ' Closing the main window empties TMP.
     <Fact>
     Public Sub CloseEmptiesTmp()
         FtpServer.Reset()
