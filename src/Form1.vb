@@ -37,7 +37,7 @@ Public Class Form1
         Dim isConnected As Boolean = Me.Connect()
         If (isConnected = False) Then
             If (setup_valid = "1") Then
-                MessageBox.Show("接続に失敗しました。" & Chr(13) + Chr(10) + "設定情報が間違えているか、インターネットに接続していません", "接続失敗")
+                MessageBox.Show("接続に失敗しました。" & vbCrLf & "設定情報が間違えているか、インターネットに接続していません", "接続失敗")
             Else
                 MessageBox.Show("接続設定画面に進みます", "SETUP")
             End If
@@ -173,12 +173,12 @@ Public Class Form1
         'DESCryptoServiceProviderオブジェクトの作成
         Dim cdc As New System.Security.Cryptography.DESCryptoServiceProvider
 
-        '3.文字列をバイト型配列に変換する 暗号化の文字をキーに設定
+        '文字列をバイト型配列に変換する 暗号化の文字をキーに設定
         Dim byteKey As Byte() = System.Text.Encoding.UTF8.GetBytes(key)
         cdc.Key = ResizeBytesArray(byteKey, cdc.Key.Length)
         cdc.IV = ResizeBytesArray(byteKey, cdc.IV.Length)
 
-        '4.文字列をバイト型配列に変換する 暗号化対象の文字列
+        '文字列をバイト型配列に変換する 暗号化対象の文字列
         Dim byteString As Byte() = System.Text.Encoding.UTF8.GetBytes(str)
 
         'MemoryStreamの作成
@@ -212,12 +212,12 @@ Public Class Form1
         'DESCryptoServiceProviderオブジェクトの作成
         Dim cdc As New System.Security.Cryptography.DESCryptoServiceProvider
 
-        '3.文字列をバイト型配列に変換する 暗号化の文字をキーに設定
+        '文字列をバイト型配列に変換する 暗号化の文字をキーに設定
         Dim byteKey As Byte() = System.Text.Encoding.UTF8.GetBytes(key)
         cdc.Key = ResizeBytesArray(byteKey, cdc.Key.Length)
         cdc.IV = ResizeBytesArray(byteKey, cdc.IV.Length)
 
-        '4.Base64で文字列を復号化したバイト配列を得る 復号化
+        'Base64で文字列を復号化したバイト配列を得る 復号化
         Dim byteString As Byte() = System.Convert.FromBase64String(str)
         'MemoryStreamの作成
         Dim ms As New System.IO.MemoryStream(byteString)
@@ -361,7 +361,7 @@ Public Class Form1
 
         Try
             For Each Directory In Me.CurrentDirectory.GetDirectories()
-                Me.lviFolder.Items.Add(DirectCast(New Form1.DirectoryItem(Directory), System.Windows.Forms.ListViewItem))
+                Me.lviFolder.Items.Add(New Form1.DirectoryItem(Directory))
             Next
         Catch ex As Exception
             MessageBox.Show("ネットワーク接続していません")
@@ -369,7 +369,7 @@ Public Class Form1
 
         Try
             For Each file In Me.CurrentDirectory.GetFiles()
-                Me.lviFolder.Items.Add(DirectCast(New Form1.FileItem(file), System.Windows.Forms.ListViewItem))
+                Me.lviFolder.Items.Add(New Form1.FileItem(file))
             Next
         Catch ex As Exception
             MessageBox.Show("ネットワーク接続していません")
@@ -388,7 +388,6 @@ Public Class Form1
 
     Private Sub lviFolder_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles lviFolder.DragDrop
         Dim file() As String = e.Data.GetData(DataFormats.FileDrop)
-        Dim i As Integer = 0
 
         If Me.FtpClient Is Nothing Then
             Return
@@ -401,14 +400,14 @@ Public Class Form1
 
         '指定されたパスがディレクトリかどうか調べる
         If System.IO.Directory.Exists(file(0)) Then
-            Dim str_add As New ProgressBar
-            str_add.Str_pt = "アップロード"
+            Dim upload_progress As New ProgressBar
+            upload_progress.Str_pt = "アップロード"
             Dim str(0, 1) As String
             str(0, 0) = file(0)
             str(0, 1) = Me.CurrentDirectory.FullName
-            str_add.str = str
-            str_add.ShowDialog()
-            If (str_add.DialogResult = Windows.Forms.DialogResult.OK) Then
+            upload_progress.str = str
+            upload_progress.ShowDialog()
+            If (upload_progress.DialogResult = Windows.Forms.DialogResult.OK) Then
                 statusBar1.Text = "アップロード完了"
             End If
         Else
@@ -445,7 +444,6 @@ Public Class Form1
     '禁止文字の有無を調べる
     Private Function InvalidChars(str As String) As Boolean
         'ファイル名に使用できない文字がないか調べる
-        Dim apath As String = str
         Dim chars() As Char = System.IO.Path.GetInvalidFileNameChars()
         For Each acs As Char In chars
             If InStr(str, acs) Then
@@ -620,7 +618,6 @@ Public Class Form1
         Dim Input_path As PathIn = New PathIn
         Input_path.ShowDialog()
         If (Input_path.DialogResult = Windows.Forms.DialogResult.OK) Then
-            Dim path As String = Input_path.TextBox1.Text
             For i = 0 To ListView1.Items.Count - 1
                 If (Input_path.TextBox1.Text = ListView1.Items(i).Text) Then
                     MessageBox.Show("同じパスが存在します")
@@ -713,7 +710,6 @@ Public Class Form1
         Dim Input_path As PathIn = New PathIn
         Input_path.ShowDialog()
         If (Input_path.DialogResult = Windows.Forms.DialogResult.OK) Then
-            Dim path As String = Input_path.TextBox1.Text
             For i = 0 To ListView1.Items.Count - 1
                 If (Input_path.TextBox1.Text = ListView1.Items(i).Text) Then
                     MessageBox.Show("同じパスが存在します")
@@ -849,8 +845,7 @@ Public Class Form1
             checkeditems(i) = ListView2.CheckedItems(i).SubItems.Item(2).Text & ListView2.CheckedItems(i).Text
             Dim dir As DirectoryInfo = New DirectoryInfo(Me.FtpClient, ListView2.CheckedItems(i).SubItems.Item(2).Text & ListView2.CheckedItems(i).Text)
             If (dir.Exists = False) Then
-                checkeditems = Nothing
-                Return checkeditems
+                Return Nothing
             End If
             i += 1
         End While
