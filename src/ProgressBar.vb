@@ -87,7 +87,6 @@ Public Class ProgressBar
     End Sub
     Private Sub BackgroundWorker1_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
         Dim str2 As String = ""
-        Dim count_d As Integer
         Dim target_d As String
         ' str has two columns, local source and remote destination base, so Length / 2 is the row
         ' count. VB array bounds make these arrays one slot longer than that.
@@ -99,7 +98,6 @@ Public Class ProgressBar
         System.Threading.Thread.Sleep(200)
         Me.Invoke(New CallDelegate(AddressOf LabelWright2))
         target_d = ""
-        count_d = 0
         Dim folder_paths() As String
         Dim folder_paths_l() As String
         Dim file_path_l() As String
@@ -108,8 +106,8 @@ Public Class ProgressBar
         Dim file_up As String
         Dim file_paths() As String
         Dim folder_p_directoryInfo As TKFP.IO.DirectoryInfo
-        Dim re_directoryInfo As IniFileHandler
-        Dim restoration_max() As String
+        Dim ini_handler As IniFileHandler
+        Dim restoration_keys() As String
         Dim i_up As Integer
 
         '　ログファイル作成
@@ -124,8 +122,7 @@ Public Class ProgressBar
                 folder_paths = System.IO.Directory.GetDirectories(target_d, "*", SearchOption.AllDirectories)
                 Array.Sort(folder_paths)
                 '子フォルダ内のファイルパスリスト取得
-                file_paths = Nothing
-                file_paths = ((System.IO.Directory.GetFiles(target_d, "*", SearchOption.TopDirectoryOnly)))
+                file_paths = System.IO.Directory.GetFiles(target_d, "*", SearchOption.TopDirectoryOnly)
                 '直下のフォルダの上書き先パスを記録
                 Modoshisaki(i) = base_str(i, 1) & Path.GetFileName(target_d) & "_" & Now.ToString("yyyyMMddHHmmss")
                 ' Log record layout: "0," or "1," followed by the local path, then the remote
@@ -149,7 +146,7 @@ Public Class ProgressBar
                 Next
                 '各フォルダごとにファイルパスリスト取得
                 For Each f_p In folder_paths
-                    file_paths_l = ((System.IO.Directory.GetFiles(f_p, "*", SearchOption.TopDirectoryOnly)))
+                    file_paths_l = System.IO.Directory.GetFiles(f_p, "*", SearchOption.TopDirectoryOnly)
 
                     file_up = Modoshisaki(i) & f_p.Replace(target_d, "").Replace("\", "/")
 
@@ -168,7 +165,6 @@ Public Class ProgressBar
             i += 1
         End While
         sw = ""
-        count_d = 0
         ' The second pass walks the same rows again, so the shared index starts over.
         i = 0
 
@@ -188,8 +184,7 @@ Public Class ProgressBar
                 Array.Sort(folder_paths_l)
 
                 '直下のファイル情報を取得
-                file_path_l = Nothing
-                file_path_l = ((System.IO.Directory.GetFiles(target_d, "*", SearchOption.TopDirectoryOnly)))
+                file_path_l = System.IO.Directory.GetFiles(target_d, "*", SearchOption.TopDirectoryOnly)
                 '最大100%16分割　分割数から追加数を判定
                 Dim kai As Double = 100 / count_f(i)
                 Dim kai_i As Integer = 1
@@ -245,7 +240,7 @@ Public Class ProgressBar
                 End If
                 '各フォルダごとにフォルダパスリスト取得
                 For Each f_p In folder_paths_l
-                    file_path_l = ((System.IO.Directory.GetFiles(f_p, "*", SearchOption.TopDirectoryOnly)))
+                    file_path_l = System.IO.Directory.GetFiles(f_p, "*", SearchOption.TopDirectoryOnly)
                     folder_p_directoryInfo = New TKFP.IO.DirectoryInfo(FtpClient, Modoshisaki(i) & "/" & f_p.Replace(target_d, "").Replace("\", "/"))
                     '子フォルダを作成
                     If cancel_flg = False Then
@@ -277,7 +272,7 @@ Public Class ProgressBar
                     End If
                 Next
                 '直下のファイル情報を取得
-                file_path_l = ((System.IO.Directory.GetFiles(target_d, "*", SearchOption.TopDirectoryOnly)))
+                file_path_l = System.IO.Directory.GetFiles(target_d, "*", SearchOption.TopDirectoryOnly)
                 For Each f_n In file_path_l
                     folder_p_directoryInfo = New TKFP.IO.DirectoryInfo(FtpClient, Modoshisaki(i))
                     Dim FileInfo_s As System.IO.FileInfo = New System.IO.FileInfo(f_n)
@@ -316,7 +311,7 @@ Public Class ProgressBar
                 For Each f_p In folder_paths_l
 
                     folder_p_directoryInfo = New TKFP.IO.DirectoryInfo(FtpClient, Modoshisaki(i) & "/" & f_p.Replace(target_d, "").Replace("\", "/"))
-                    file_path_l = ((System.IO.Directory.GetFiles(f_p, "*", SearchOption.TopDirectoryOnly)))
+                    file_path_l = System.IO.Directory.GetFiles(f_p, "*", SearchOption.TopDirectoryOnly)
                     For Each f_n In file_path_l
                         Dim FileInfo_s As System.IO.FileInfo = New System.IO.FileInfo(f_n)
                         Dim file_path_up As String = folder_p_directoryInfo.FullName & FileInfo_s.Name
@@ -353,14 +348,14 @@ Public Class ProgressBar
                 Next
 
                 'Restoration_dataに追加
-                re_directoryInfo = New IniFileHandler("SETUP.ini")
-                restoration_max = re_directoryInfo.GetSectionName("RESTORATION_NAME")
+                ini_handler = New IniFileHandler("SETUP.ini")
+                restoration_keys = ini_handler.GetSectionName("RESTORATION_NAME")
                 i_up = 0
 
-                If restoration_max IsNot Nothing Then
+                If restoration_keys IsNot Nothing Then
                     ' Keys are RESTORATION_NAME followed by a number. The loop keeps the largest
                     ' number, and i_up stays 0 when the section is empty or missing.
-                    For Each r In restoration_max
+                    For Each r In restoration_keys
                         r = r.Replace("RESTORATION_NAME", "")
                         If i_up < r Then
                             i_up = r
@@ -370,12 +365,12 @@ Public Class ProgressBar
 
                 folder_p_directoryInfo = New TKFP.IO.DirectoryInfo(FtpClient, Modoshisaki(i))
                 'リストアにバックアップ結果を追加
-                re_directoryInfo.SetProfileString("RESTORATION_NAME", "RESTORATION_NAME" & i_up + 1, folder_p_directoryInfo.Name)
+                ini_handler.SetProfileString("RESTORATION_NAME", "RESTORATION_NAME" & i_up + 1, folder_p_directoryInfo.Name)
                 ' The three sections are keyed by the new remote folder name and store the local
                 ' source, the destination base and the restoration label.
-                re_directoryInfo.SetProfileString("RESTORATION_PATH_LIST", folder_p_directoryInfo.Name, target_d)
-                re_directoryInfo.SetProfileString("RESTORATION_PATH_LIST_SAVE", folder_p_directoryInfo.Name, base_str(i, 1))
-                re_directoryInfo.SetProfileString("RESTORATION_PATH_LIST_POINT", folder_p_directoryInfo.Name, restoration)
+                ini_handler.SetProfileString("RESTORATION_PATH_LIST", folder_p_directoryInfo.Name, target_d)
+                ini_handler.SetProfileString("RESTORATION_PATH_LIST_SAVE", folder_p_directoryInfo.Name, base_str(i, 1))
+                ini_handler.SetProfileString("RESTORATION_PATH_LIST_POINT", folder_p_directoryInfo.Name, restoration)
                 '進捗100％に
 
                 BackgroundWorker1.ReportProgress(100)
@@ -424,12 +419,11 @@ Public Class ProgressBar
             logstr_i = logs
             count_d = 0
             '　ログファイル取得→ログ内容、ログパースに分割→パースする
-            Dim sr As New System.IO.StreamReader(logfiles(logs), System.Text.Encoding.GetEncoding(65001))
+            Dim sr As New System.IO.StreamReader(logfiles(logs), System.Text.Encoding.UTF8)
             Dim resu As String = sr.ReadToEnd
             sr.Close()
             '　ログパース
-            Dim tmp As String = vbCrLf
-            Dim tmp_c() As Char = tmp.ToCharArray()
+            Dim tmp_c() As Char = vbCrLf.ToCharArray()
             ' Splitting on CR and LF as separate characters leaves an empty string between them,
             ' so each record takes four slots: flag line, empty, remote path, empty. That is why
             ' the loops below step by four and read the remote path at j + 2.
@@ -463,7 +457,7 @@ Public Class ProgressBar
             Dim w As Integer = 0
             Dim kai_w As Integer = 0
             If kai >= 0.6 Then
-                w = Math.Round(Math.Round(100 / count_d, 0))
+                w = Math.Round(100 / count_d, 0)
             Else
                 While Math.Round(kai, 0) <= 1
                     kai = kai * 10
@@ -1038,12 +1032,11 @@ Public Class ProgressBar
             '　ログファイル取得　空白なしに指定
 
             '　ログファイル取得→ログ内容、ログパースに分割→パースする
-            Dim sr As New System.IO.StreamReader(logfiles(logs), System.Text.Encoding.GetEncoding(65001))
+            Dim sr As New System.IO.StreamReader(logfiles(logs), System.Text.Encoding.UTF8)
             Dim resu As String = sr.ReadToEnd
             sr.Close()
             '　ログパース
-            Dim tmp As String = vbCrLf
-            Dim tmp_c() As Char = tmp.ToCharArray()
+            Dim tmp_c() As Char = vbCrLf.ToCharArray()
             ' The same four-slot layout applies here: flag line, empty, remote path, empty. The
             ' remote path is always at j + 2.
             Dim temp() As String = resu.Split(tmp_c)
@@ -1070,7 +1063,7 @@ Public Class ProgressBar
             Dim w As Integer = 0
             Dim kai_w As Integer = 0
             If kai >= 0.6 Then
-                w = Math.Round(Math.Round(100 / count_d, 0))
+                w = Math.Round(100 / count_d, 0)
             Else
                 While Math.Round(kai, 0) <= 1
                     kai = kai * 10
@@ -1274,8 +1267,7 @@ Public Class ProgressBar
     '　ログとログパースを比較しアップロード完了したものは後は消去前はログに追加　あればログから成功したものを消す
     Private Sub CancelBackup()
         Dim sw_ary() As String
-        Dim tmp As String = vbCrLf
-        Dim tmp_c() As Char = tmp.ToCharArray()
+        Dim tmp_c() As Char = vbCrLf.ToCharArray()
         Dim joingct As Integer
         Dim joingct2 As Integer
         Dim join_word As String
@@ -1284,7 +1276,7 @@ Public Class ProgressBar
         Dim sr As System.IO.StreamReader
         Dim resu As String
         'ログの読み込み
-        sr = New System.IO.StreamReader(logstr(logstr_i), System.Text.Encoding.GetEncoding(65001))
+        sr = New System.IO.StreamReader(logstr(logstr_i), System.Text.Encoding.UTF8)
         resu = sr.ReadToEnd
         sr.Close()
 
