@@ -156,9 +156,7 @@ Public Class IniFileHandler
     ''' </summary>
     Public Function GetSectionName(ByVal AppName As String) As String()
         Dim buff(1024) As Byte
-        Dim tmp As String = Nothing
-        Dim tmp2 As String = "*"
-        Dim num As Integer = GetPrivateProfileStringByByteArray(AppName, tmp, tmp2, buff, buff.Length, Me.m_sIniFilePath)
+        Dim num As Integer = GetPrivateProfileStringByByteArray(AppName, Nothing, "*", buff, buff.Length, Me.m_sIniFilePath)
 
         Try
             Dim t As String = System.Text.Encoding.Default.GetString(buff, 0, num - 1)
