@@ -162,8 +162,7 @@ Public Class BackUpItem_property
             '新しい配列の方が小さい時はXORをとりながらコピー
             Dim newIndex As Integer = 0
             For i As Integer = 0 To bytes.Length - 1
-                newBytes(newIndex) = CType( _
-                    newBytes(newIndex) Xor bytes(i), Byte)
+                newBytes(newIndex) = newBytes(newIndex) Xor bytes(i)
                 newIndex += 1
                 If newIndex >= newBytes.Length Then
                     newIndex = 0

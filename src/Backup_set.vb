@@ -236,7 +236,7 @@ Public Class backup_set
 			Dim stPos As Integer = 0
 			Dim i As Integer
 			For i = 0 To bytes.Length - 1
-				newBytes(stPos) = CType((newBytes(stPos) Xor bytes(i)), [Byte])
+				newBytes(stPos) = newBytes(stPos) Xor bytes(i)
 				stPos += 1
 				If stPos >= newBytes.Length Then
 					stPos = 0

@@ -250,7 +250,7 @@ Public Class Form1
         Else
             Dim pos As Integer = 0
             For i As Integer = 0 To bytes.Length - 1
-                newBytes(pos) = CByte(newBytes(pos) Xor bytes(i))
+                newBytes(pos) = newBytes(pos) Xor bytes(i)
                 pos += 1
                 If pos >= newBytes.Length Then
                     pos = 0
